@@ -1,0 +1,32 @@
+Imports System.Runtime.InteropServices
+
+''' <summary>
+''' Sends each log string as ANSI text in CoTaskMem memory to the window handle given to init_log.
+''' </summary>
+Public Class PrilavelLog
+    Private Shared h As IntPtr
+    Public Shared dbg As Integer = 1
+    Public Shared dbg_N As Integer = 0
+    Private Shared syncObject As New Object
+
+    Public Shared Sub init_log(ByVal h_log As IntPtr)
+        h = h_log
+    End Sub
+
+    Public Shared Sub log(ByVal str As String)
+        ' Setting dbg to 0 turns all logging off.
+        If dbg = 0 Then
+            Exit Sub
+        End If
+
+        SyncLock (syncObject)
+            Dim buff As IntPtr
+            buff = Marshal.StringToCoTaskMemAnsi(str)
+            PrilavelEngClass.eng_lib.SendMessage(h, 3001, buff, 0)
+            ' The buffer is freed once SendMessage returns, so the receiver must copy the text
+            ' while handling the message.
+            Marshal.FreeCoTaskMem(buff)
+        End SyncLock
+    End Sub
+
+End Class

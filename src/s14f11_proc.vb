@@ -1,0 +1,64 @@
+Module s14f11_proc
+
+	Private Sub OutLog(ByVal str As String)
+		formMain.fm.OutLog(str + vbLf)
+	End Sub
+
+	Public Sub s14f11(ByVal trid As UInteger, ByRef smsg As DshEngClass.DSHMSG)
+		Dim locl As DshEngClass.DshCj
+		Dim rsp As DshEngClass.DshS14Rsp
+		Dim rcode, ei, scnt, ecnt, psate As Integer
+		Dim d_res As DshEngClass.DshS14F12Response
+
+		OutLog("  S14F11 : Delete Object Request(Cj)")
+		locl = New DshEngClass.DshCj
+		rsp = New DshEngClass.DshS14Rsp
+		d_res = New DshEngClass.DshS14F12Response
+
+		rcode = 0
+		ecnt = 0
+
+		locl = New DshEngClass.DshCj
+		ei = locl.decode(smsg)
+		If ei = 0 Then
+			If ei = 0 Then
+				' オートハンドリングしていなかったら
+				psate = DshWpInfo.get_proc_state()
+				' The WP is told only when the process state is 16.
+				If (psate = 16) Then
+					' WPにPJオペレーション中キュー
+					DshWpInfo.send_wp_msg(2, 3595, 0, 0, IntPtr.Zero, IntPtr.Zero)
+				End If
+			Else
+				' PJ をDELETEする
+				locl.delete(locl.cjid)
+				disp_cj_info.disp_DshCj(locl)
+			End If
+			' A non-zero ack from setting 16 adds five error entries, with codes 1, 4, 7, 10 and
+			' 13.
+			rcode = formAckSet.get_ack_data(16)
+			If (rcode <> 0) Then
+				ecnt = 5
+			End If
+			rsp.init_set(locl, rcode)
+			For scnt = 0 To ecnt - 1
+				rsp.add_error(scnt * 3 + 1, "errtext-" + scnt.ToString)
+			Next
+		Else
+			OutLog("  !! S14F11 decode error")
+			rcode = 5
+			rsp.init_set(locl, rcode)
+			' ecnt is still 0 here, so a decode error replies with code 5 and no error entries.
+			For scnt = 0 To ecnt - 1
+				rsp.add_error(scnt * 3 + 1, "errtext-" + scnt.ToString)
+			Next
+		End If
+
+		d_res.response(trid, rsp)
+		If (rcode = 0) Then
+		End If
+
+	End Sub
+
+
+End Module

@@ -3,7 +3,7 @@
 ''' set_SECS2_msg is called.
 ''' </summary>
 Public Class SECS2_MsgReg
-    Public eng_class As PrilavelEngClass.PrilavelEngine
+    Public eng_class As DshEngClass.DshEngine
 
     ''' <summary>
     ''' Returns 0 when every message is registered. Otherwise it returns the first nonzero code, and

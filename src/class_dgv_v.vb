@@ -1,5 +1,5 @@
 Imports System.Math
-Imports PrilavelDgvLib
+Imports DshDgvLib
 
 ''' <summary>
 ''' Fills a grid with the EC, SV, DVVAL or V items chosen by v_index. Each ID gets one row with
@@ -42,8 +42,8 @@ Friend Class class_dgv_v
     Dim name_list As String() = Nothing
     Dim v_count As Integer = 0
 
-    Dim v_class As New PrilavelEngClass.PrilavelV                 ' 装置変数クラスライブラリー
-    Dim class_dgv As New PrilavelDgv                        ' ＤＧＶデータクラスライブラリー
+    Dim v_class As New DshEngClass.DshV                 ' 装置変数クラスライブラリー
+    Dim class_dgv As New DshDgv                        ' ＤＧＶデータクラスライブラリー
 
     ''' <summary>
     ''' The order must match the Select Case branches in get_v_list.
@@ -85,20 +85,20 @@ Friend Class class_dgv_v
         If v_count = 0 Then
             class_dgv.PutCellData(0, 0, "---")
         Else
-            Dim v As PrilavelEngClass.PrilavelV = Nothing
+            Dim v As DshEngClass.DshV = Nothing
             ' This buffer is reused for every row, and each row overwrites all N_CLM entries.
             Dim data(N_CLM - 1) As String
             Dim i As Integer
 
             For i = 0 To v_count - 1
-                ' A PrilavelV is built for each ID to read its name, format and value, then
+                ' A DshV is built for each ID to read its name, format and value, then
                 ' disposed once its row is written.
-                v = New PrilavelEngClass.PrilavelV(id_list(i))
+                v = New DshEngClass.DshV(id_list(i))
                 data(0) = (i + 1).ToString
                 data(1) = v.name
                 data(2) = v.id.ToString
-                data(3) = PrilavelEngClass.HSMS.get_ic_name(v.format)
-                data(4) = PrilavelEngClass.PrilavelLib.ptr_to_string(v.value, v.format)
+                data(3) = DshEngClass.HSMS.get_ic_name(v.format)
+                data(4) = DshEngClass.DshLib.ptr_to_string(v.value, v.format)
                 class_dgv.PutRowData(i, data)
                 v.Dispose()
             Next i
@@ -115,15 +115,15 @@ Friend Class class_dgv_v
     ''' v_count.
     ''' </summary>
     Private Function get_v_list() As Integer
-        Dim ec As PrilavelEngClass.PrilavelEC = Nothing
-        Dim sv As PrilavelEngClass.PrilavelSV = Nothing
-        Dim dv As PrilavelEngClass.PrilavelDV = Nothing
-        Dim v As PrilavelEngClass.PrilavelV = Nothing
+        Dim ec As DshEngClass.DshEC = Nothing
+        Dim sv As DshEngClass.DshSV = Nothing
+        Dim dv As DshEngClass.DshDV = Nothing
+        Dim v As DshEngClass.DshV = Nothing
 
         ' Any v_index outside 0 to 3 leaves v_count and both lists unchanged.
         Select Case v_index
             Case 0
-                ec = New PrilavelEngClass.PrilavelEC
+                ec = New DshEngClass.DshEC
                 v_count = ec.id_count
                 If v_count > 0 Then
                     ReDim id_list(v_count - 1)
@@ -132,7 +132,7 @@ Friend Class class_dgv_v
                 End If
 
             Case 1
-                sv = New PrilavelEngClass.PrilavelSV
+                sv = New DshEngClass.DshSV
                 v_count = sv.id_count
                 If v_count > 0 Then
                     ReDim id_list(v_count - 1)
@@ -141,7 +141,7 @@ Friend Class class_dgv_v
                 End If
 
             Case 2
-                dv = New PrilavelEngClass.PrilavelDV
+                dv = New DshEngClass.DshDV
                 v_count = dv.id_count
                 If v_count > 0 Then
                     ReDim id_list(v_count - 1)
@@ -150,7 +150,7 @@ Friend Class class_dgv_v
                 End If
 
             Case 3
-                v = New PrilavelEngClass.PrilavelV
+                v = New DshEngClass.DshV
                 v_count = v.id_count
                 If v_count > 0 Then
                     ReDim id_list(v_count - 1)

@@ -1,13 +1,13 @@
 Friend Class disp_car_act_info
     Private Shared Sub OutLog(ByVal str As String)
-        PrilavelLog.log(str & vbLf)
+        DshLog.log(str & vbLf)
     End Sub
 
     ''' <summary>
     ''' Logs a carrier action with one block of lines per attribute.
     ''' </summary>
-    Public Shared Sub disp_PrilavelCardAction(ByRef info As PrilavelEngClass.PrilavelCarAction)
-        OutLog("----- PrilavelCarAction Class Information -----")
+    Public Shared Sub disp_DshCardAction(ByRef info As DshEngClass.DshCarAction)
+        OutLog("----- DshCarAction Class Information -----")
 
         OutLog("    action    = " & Convert.ToString(info.caction))
         OutLog("    carid     = " & Convert.ToString(info.carid))

@@ -1,13 +1,13 @@
 Friend Class disp_car_info
     Private Shared Sub OutLog(ByVal str As String)
-        PrilavelLog.log(str & vbLf)
+        DshLog.log(str & vbLf)
     End Sub
 
     ''' <summary>
     ''' Logs the carrier fields and then one block per slot.
     ''' </summary>
-    Public Shared Sub disp_PrilavelCar(ByRef info As PrilavelEngClass.PrilavelCar)
-        OutLog("----- PrilavelCar Class information -----")
+    Public Shared Sub disp_DshCar(ByRef info As DshEngClass.DshCar)
+        OutLog("----- DshCar Class information -----")
 
         OutLog("    carid      = " & Convert.ToString(info.carid))
         OutLog("    capacity   = " & info.capacity.ToString)
@@ -30,10 +30,10 @@ Friend Class disp_car_info
     End Sub
 
     ''' <summary>
-    ''' Prints the same slot output as disp_PrilavelCar without the carrier fields.
+    ''' Prints the same slot output as disp_DshCar without the carrier fields.
     ''' </summary>
-    Public Shared Sub disp_car_slot(ByRef info As PrilavelEngClass.PrilavelCar)
-        OutLog("----- PrilavelCar.slot_list Information -----")
+    Public Shared Sub disp_car_slot(ByRef info As DshEngClass.DshCar)
+        OutLog("----- DshCar.slot_list Information -----")
         OutLog("    slot count = " & info.slot_count.ToString)
         If info.slot_count > 0 Then
             Dim i As Integer
@@ -47,8 +47,8 @@ Friend Class disp_car_info
     ''' <summary>
     ''' i is the position in slot_list, shown ahead of the slot's own ID.
     ''' </summary>
-    Public Shared Sub disp_slot_info(ByVal i As Integer, ByRef info As PrilavelEngClass.PrilavelCarSlot)
-        OutLog("     " & PrilavelEngClass.PrilavelLib.LeftPad(i.ToString, 2) & ". slotid     = " & info.id.ToString)
+    Public Shared Sub disp_slot_info(ByVal i As Integer, ByRef info As DshEngClass.DshCarSlot)
+        OutLog("     " & DshEngClass.DshLib.LeftPad(i.ToString, 2) & ". slotid     = " & info.id.ToString)
         OutLog("        mid         = " & Convert.ToString(info.mid))
         OutLog("        substid     = " & Convert.ToString(info.substid))
         OutLog("        location    = " & Convert.ToString(info.location))

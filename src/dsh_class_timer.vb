@@ -3,13 +3,13 @@
 ''' index: the active chain starts at top_ptr, the free chain at free_ptr, and nil ends a chain.
 ''' Each active block holds an event that is set when its count reaches zero.
 ''' </summary>
-Public Class prilavel_class_timer
+Public Class dsh_class_timer
     Private Const nil As Integer = -1
     ''' <summary>
     ''' The timer and the chains are Shared, so constructing another instance resets them for every
     ''' instance.
     ''' </summary>
-    Private Shared prilavel_timer As System.Timers.Timer         ' shared object
+    Private Shared dsh_timer As System.Timers.Timer         ' shared object
 
     Private Structure timer_ctb
         Dim [next] As Integer                  ' pointer to a timer control block
@@ -51,13 +51,13 @@ Public Class prilavel_class_timer
         Next
 
         ' Create the timer. Set the Interval to 10 milliseconds.
-        prilavel_timer = New System.Timers.Timer()
-        ' One tick is 10 ms, and prilavel_start_timer converts milliseconds to ticks.
-        prilavel_timer.Interval = 10
+        dsh_timer = New System.Timers.Timer()
+        ' One tick is 10 ms, and dsh_start_timer converts milliseconds to ticks.
+        dsh_timer.Interval = 10
 
         ' Hook up the Elapsed event for the timer. 
-        AddHandler prilavel_timer.Elapsed, AddressOf callback_timer
-        prilavel_timer.Enabled = True
+        AddHandler dsh_timer.Elapsed, AddressOf callback_timer
+        dsh_timer.Enabled = True
     End Sub
 
     ''' <summary>
@@ -66,8 +66,8 @@ Public Class prilavel_class_timer
     Public Sub stop_timer()
         Dim i As Integer
 
-        ' stop the prilavel timer
-        prilavel_timer.Enabled = False
+        ' stop the dsh timer
+        dsh_timer.Enabled = False
 
         ' delete unreleased timers
         i = top_ptr
@@ -78,14 +78,14 @@ Public Class prilavel_class_timer
             i = ctb(i).next
         Loop
 
-        prilavel_timer.Dispose()
-        prilavel_timer.Close()
+        dsh_timer.Dispose()
+        dsh_timer.Close()
     End Sub
 
     ''' <summary>
     ''' tv is in milliseconds. Returns the block number, or nil when no block is free.
     ''' </summary>
-    Public Function prilavel_start_timer(ByVal tv As Integer) As Integer
+    Public Function dsh_start_timer(ByVal tv As Integer) As Integer
         Dim timer_n As Integer
 
         ' "/" divides in floating point and the result is rounded to nearest even on assignment,
@@ -115,10 +115,10 @@ Public Class prilavel_class_timer
     End Function
 
     ''' <summary>
-    ''' x must be a number returned by prilavel_start_timer. Once x is stopped, wait_event and
+    ''' x must be a number returned by dsh_start_timer. Once x is stopped, wait_event and
     ''' set_event must not be called for it.
     ''' </summary>
-    Public Sub prilavel_stop_timer(ByVal x As Integer)
+    Public Sub dsh_stop_timer(ByVal x As Integer)
         System.Threading.Monitor.Enter(syncObject)
         do_stop_timer(x)
         System.Threading.Monitor.Exit(syncObject)
@@ -189,7 +189,7 @@ Public Class prilavel_class_timer
     Private Shared Sub callback_timer(ByVal myObject As Object, ByVal myEventArgs As System.EventArgs)
         Dim i As Integer
 
-        prilavel_timer.Enabled = False
+        dsh_timer.Enabled = False
         System.Threading.Monitor.Enter(syncObject)
         i = top_ptr
         Do While i <> nil
@@ -203,7 +203,7 @@ Public Class prilavel_class_timer
             i = ctb(i).next
         Loop
         System.Threading.Monitor.Exit(syncObject)
-        prilavel_timer.Enabled = True
+        dsh_timer.Enabled = True
     End Sub
 
 End Class

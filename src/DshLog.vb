@@ -3,7 +3,7 @@ Imports System.Runtime.InteropServices
 ''' <summary>
 ''' Sends each log string as ANSI text in CoTaskMem memory to the window handle given to init_log.
 ''' </summary>
-Public Class PrilavelLog
+Public Class DshLog
     Private Shared h As IntPtr
     Public Shared dbg As Integer = 1
     Public Shared dbg_N As Integer = 0
@@ -22,7 +22,7 @@ Public Class PrilavelLog
         SyncLock (syncObject)
             Dim buff As IntPtr
             buff = Marshal.StringToCoTaskMemAnsi(str)
-            PrilavelEngClass.eng_lib.SendMessage(h, 3001, buff, 0)
+            DshEngClass.eng_lib.SendMessage(h, 3001, buff, 0)
             ' The buffer is freed once SendMessage returns, so the receiver must copy the text
             ' while handling the message.
             Marshal.FreeCoTaskMem(buff)

@@ -1,21 +1,21 @@
 ''' <summary>
 ''' Writes terminal message contents to the log, one line per field, followed by a blank line.
 ''' </summary>
-Friend Class disp_PrilavelTMsg
+Friend Class disp_DshTMsg
     Private Shared Sub OutLog(ByVal str As String)
-        PrilavelLog.log(str & vbLf)
+        DshLog.log(str & vbLf)
     End Sub
 
-    Public Shared Sub disp_PrilavelTermMsg(ByRef info As PrilavelEngClass.PrilavelTermMsg)
-        OutLog("----- PrilavelTermMsg Class Information -----")
+    Public Shared Sub disp_DshTermMsg(ByRef info As DshEngClass.DshTermMsg)
+        OutLog("----- DshTermMsg Class Information -----")
 
         OutLog("    tid   = " & info.tid.ToString)
         OutLog("    text  = " & Convert.ToString(info.text))
         OutLog("")
     End Sub
 
-    Public Shared Sub disp_PrilavelTermMultiMsg(ByRef info As PrilavelEngClass.PrilavelTermMultiMsg)
-        OutLog("----- PrilavelTermMultiMsg Class Information -----")
+    Public Shared Sub disp_DshTermMultiMsg(ByRef info As DshEngClass.DshTermMultiMsg)
+        OutLog("----- DshTermMultiMsg Class Information -----")
 
         OutLog("    tid   = " & info.tid.ToString)
         OutLog("    count = " & info.count.ToString)

@@ -3,7 +3,7 @@ Imports System.Runtime.InteropServices
 ''' <summary>
 ''' A fixed-capacity ring buffer of unmanaged pointers. put and get are serialized by syncObject.
 ''' </summary>
-Public Class PrilavelList
+Public Class DshList
     Private size As Integer
     Private count As Integer = 0
     Private list As IntPtr()

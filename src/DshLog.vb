@@ -19,14 +19,15 @@ Public Class DshLog
             Exit Sub
         End If
 
-        SyncLock (syncObject)
-            Dim buff As IntPtr
-            buff = Marshal.StringToCoTaskMemAnsi(str)
-            DshEngClass.eng_lib.SendMessage(h, 3001, buff, 0)
-            ' The buffer is freed once SendMessage returns, so the receiver must copy the text
-            ' while handling the message.
-            Marshal.FreeCoTaskMem(buff)
-        End SyncLock
+        ' No lock around SendMessage: the log window's thread already takes the lines one at a
+        ' time, and a thread waiting on that window while holding a lock the window's thread
+        ' wants would never return.
+        Dim buff As IntPtr
+        buff = Marshal.StringToCoTaskMemAnsi(str)
+        DshEngClass.eng_lib.SendMessage(h, 3001, buff, 0)
+        ' The buffer is freed once SendMessage returns, so the receiver must copy the text
+        ' while handling the message.
+        Marshal.FreeCoTaskMem(buff)
     End Sub
 
 End Class

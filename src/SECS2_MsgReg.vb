@@ -179,6 +179,11 @@ Public Class SECS2_MsgReg
                 Exit Do
             End If
 
+            rc = eng_class.set_pri_msg(15, 17)              ' S15F17
+            If rc <> 0 Then
+                Exit Do
+            End If
+
             Exit Do
         Loop
 

@@ -137,7 +137,7 @@ Class disp_cj_info
 		OutLog("         count   = " + info.count.ToString)
 		If (info.count > 0) Then
 			For i = 0 To info.count - 1
-				ce = New DshEngClass.DshCE(formid.fm.ceid_list.id_list(i))
+				ce = New DshEngClass.DshCE(CUInt(info.ceid_list(i)))
 				OutLog("           " + i.ToString + ". " + info.ceid_list(i).ToString + "  " + ce.name)
 			Next i
 		End If

@@ -29,7 +29,6 @@ Module s14f11_proc
 					' WPにPJオペレーション中キュー
 					DshWpInfo.send_wp_msg(2, 3595, 0, 0, IntPtr.Zero, IntPtr.Zero)
 				End If
-			Else
 				' PJ をDELETEする
 				locl.delete(locl.cjid)
 				disp_cj_info.disp_DshCj(locl)

@@ -8,7 +8,8 @@ Module s15f17_proc
 
 	''' <summary>
 	''' Unlike the other handlers, the ack does not come from formAckSet. Success sends code 0 with
-	''' no errors. A decode error sends code 5 and one error, code 2. Both replies carry "rcp_body".
+	''' no errors and the body of the asked recipe as S15F13 stored it ("" when none). A decode error
+	''' sends code 5, one error, code 2, and "rcp_body".
 	''' </summary>
 	Public Sub s15f17(ByVal trid As UInteger, ByRef smsg As DSHMSG)
 		Dim s15f18_rsp As DshS15F18Response
@@ -27,7 +28,7 @@ Module s15f17_proc
 		If ei = 0 Then
 			disp_rcp_info.disp_DshRecipeRetrieve(rcp)
 			rcp_rsp = New DshRcpS15F18Rsp
-			rcp_rsp.set_init_info(1, "rcp_body", rcode)
+			rcp_rsp.set_init_info(1, rcp.rcpbody, rcode)
 			For scnt = 0 To ecnt - 1
 				rcp_rsp.add_err(scnt + 2, "err_text-" + scnt.ToString)
 			Next

@@ -185,6 +185,32 @@ Class s3f17_proc
 
 
     Public Shared Sub s3f17_PodAction(ByVal trid As UInt32, ByRef smsg As DSHMSG)
+        ' pp_proc for S3F17 : Pod Action Control
+        OutLog("  S3F17 : Pod Action Control")
+        Dim ack As Integer = 0
+        Dim info As New DshEngClass.TPACT_INFO
+        Dim drc As DshEngClass.DshCarActionRsp
+        Dim res As New DshEngClass.DshS3F18Response()
+        If info.decode(smsg) = 0 Then
+            OutLog("  action=" + info.action + " podid=" + info.podid + " ptn=" + info.ptn.ToString)
+            For i As Integer = 0 To info.count - 1
+                OutLog("    " + info.list(i).name + " = " + DshLib.DshPtrToFmtDataString(info.list(i).value, info.list(i).format, info.list(i).size))
+            Next i
+            ack = formAckSet.get_ack_data(7)
+            If ack = 0 Then
+                ack = PodActionProc(info)
+            End If
+            drc = New DshEngClass.DshCarActionRsp(ack)
+            If ack <> 0 Then
+                drc.add_error(1, "err_text0")
+            End If
+        Else
+            ack = 1
+            drc = New DshEngClass.DshCarActionRsp(ack)
+            drc.add_error(99, "Msg Format Error")
+        End If
+        Call disp_port.disp_DshCarActionRsp(drc)
+        Call res.response(trid, drc)
     End Sub
 
     Private Shared Function PodActionProc(ByRef info As DshEngClass.TPACT_INFO) As Integer

@@ -516,14 +516,16 @@ Namespace DshEngClass
         End Function
 
         ''' <summary>
-        ''' A named lock between processes: a file in the temp folder holding the owner's process id.
-        ''' GetLastError then gives 183 when a live process already holds the name.
+        ''' A named lock between processes: a file in the temp folder holding the owner's process id,
+        ''' held until CloseHandle. GetLastError then gives 183 while a live process, this one
+        ''' included, holds the name.
         ''' </summary>
         Public Shared Function CreateMutex(ByVal attr As IntPtr, ByVal owner As Boolean, ByVal name As String) As IntPtr
             Dim path = IO.Path.Combine(IO.Path.GetTempPath(), name & ".lock")
             last_error = 0
+            If locks.ContainsValue(path) Then last_error = 183
             Try
-                If IO.File.Exists(path) Then
+                If last_error = 0 AndAlso IO.File.Exists(path) Then
                     Dim pid = CInt(IO.File.ReadAllText(path).Trim())
                     If pid <> Process.GetCurrentProcess().Id AndAlso process_alive(pid) Then last_error = 183
                 End If

@@ -27,6 +27,8 @@ Public Class HostLink
     Public ReadOnly received As New List(Of HostMsg)
     Public log As Action(Of String) = Sub(s) Console.WriteLine(s)
     Public selected As Boolean
+    ''' <summary>The COMMACK that S1F14 carries (0 accepts communication).</summary>
+    Public commack As Integer = 0
 
     ''' <summary>Connects (retrying until timeout_ms) and selects.</summary>
     Public Function connect(ByVal ip As String, ByVal port As Integer, Optional ByVal timeout_ms As Integer = 20000) As Boolean
@@ -123,9 +125,9 @@ Public Class HostLink
     End Function
 
     ''' <summary>The usual secondary of an equipment primary, or Nothing.</summary>
-    Public Shared Function answer(ByVal m As HostMsg) As SecsItem
+    Public Function answer(ByVal m As HostMsg) As SecsItem
         Select Case m.s * 256 + m.f
-            Case &H10D : Return SecsItem.L(SecsItem.Bin(0), SecsItem.L())           ' S1F13 -> S1F14
+            Case &H10D : Return SecsItem.L(SecsItem.Bin(commack), SecsItem.L())     ' S1F13 -> S1F14
             Case &H101 : Return SecsItem.L()                                        ' S1F1 -> S1F2
             Case &H501, &H601, &H60B, &HA01 : Return SecsItem.Bin(0)        ' S5F2, S6F2, S6F12, S10F2
         End Select

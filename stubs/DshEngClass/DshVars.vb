@@ -61,7 +61,7 @@ Namespace DshEngClass
             End If
             name = d.name
             format = d.value.fmt
-            size = d.value.data.Length
+            size = d.value.Count
             value = DshLib.alloc_value(d.value.data)
             Return 0
         End Function
@@ -222,7 +222,7 @@ Namespace DshEngClass
                     v_L_list.list.Add(New DshV_Value(vid, x))
                 Next
             Else
-                size = it.data.Length
+                size = it.Count
                 count = it.Count
                 value = DshLib.alloc_value(it.data)
             End If

@@ -150,7 +150,7 @@ Namespace DshEngClass
         Public Sub New(ByVal v As SecsItem)
             name = txt(need(v, SecsItem.F_L, 2)(0))
             format = v(1).fmt
-            size = v(1).data.Length
+            size = v(1).Count
             value = DshLib.alloc_value(v(1).data)
         End Sub
     End Class

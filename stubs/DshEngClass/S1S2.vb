@@ -97,7 +97,7 @@ Namespace DshEngClass
         Public Sub New(ByVal name As String, ByVal it As SecsItem)
             Me.name = name
             format = it.fmt
-            size = it.data.Length
+            size = it.Count
             value = DshLib.alloc_value(it.data)
         End Sub
     End Class

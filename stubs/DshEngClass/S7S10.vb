@@ -88,7 +88,7 @@ Namespace DshEngClass
             ccode_list = New List(Of DshFppCcode)
             For Each c In chk(b(3), SecsItem.F_L).items
                 Dim cc = chk(chk(c, SecsItem.F_L, 2)(0), -1)
-                ccode_list.Add(New DshFppCcode With {.ccode = DshLib.alloc_value(cc.data), .ccode_format = cc.fmt, .ccode_size = cc.data.Length,
+                ccode_list.Add(New DshFppCcode With {.ccode = DshLib.alloc_value(cc.data), .ccode_format = cc.fmt, .ccode_size = cc.Count,
                     .para_list = chk(c(1), SecsItem.F_L).items.Select(Function(p) New DshPara("", chk(p, -1))).ToList()})
             Next
             src = b

@@ -366,11 +366,13 @@ Namespace DshEngClass
             Return p
         End Function
 
+        ''' <summary>The values at ptr as text; size counts elements (characters for ASCII).</summary>
         Public Shared Function DshPtrToFmtDataString(ByVal ptr As IntPtr, ByVal fmt As Integer, ByVal size As Integer) As String
             If ptr = IntPtr.Zero Then Return ""
             Dim it As New SecsItem(fmt)
-            it.data = New Byte(Math.Max(0, size) - 1) {}
-            If size > 0 Then Marshal.Copy(ptr, it.data, 0, size)
+            Dim n As Integer = Math.Max(0, size) * SecsItem.elem_size(fmt)
+            it.data = New Byte(n - 1) {}
+            If n > 0 Then Marshal.Copy(ptr, it.data, 0, n)
             Return it.ToString()
         End Function
 
@@ -378,7 +380,7 @@ Namespace DshEngClass
         Public Shared Function ptr_to_string(ByVal ptr As IntPtr, ByVal fmt As Integer) As String
             If ptr = IntPtr.Zero Then Return ""
             If fmt = SecsItem.F_A OrElse fmt = SecsItem.F_J Then Return Marshal.PtrToStringAnsi(ptr)
-            Return DshPtrToFmtDataString(ptr, fmt, SecsItem.elem_size(fmt))
+            Return DshPtrToFmtDataString(ptr, fmt, 1)
         End Function
 
         Public Shared Function LeftPad(ByVal s As String, ByVal n As Integer) As String

@@ -144,8 +144,9 @@ Public Class formDgv
     End Sub
 
     ''' <summary>
-    ''' Logs the host's reply (block or not). The line is written from formMain's thread, so that a
-    ''' reply coming on the engine's thread never waits on a log line of this window.
+    ''' Logs the host's reply (block or not), after the send's own lines. The line is posted to
+    ''' formMain's thread: the engine's receiving thread must not wait on a window thread that may
+    ''' itself be waiting for a reply (ﾌﾞﾛｯｸﾓｰﾄﾞ).
     ''' </summary>
     Private Shared Function reply_logger(ByVal name As String) As Action(Of Integer, SecsItem)
         Return Sub(st As Integer, rep As SecsItem) formMain.fm.BeginInvoke(New Action(Sub() formMain.fm.OutLog("  " & name & " reply st = " & st.ToString & If(rep Is Nothing, "", vbLf & rep.ToSml()))))

@@ -4,20 +4,8 @@ Namespace DshEngClass
 
     ''' <summary>Item checks and store access of the stream 14-16 classes.</summary>
     Friend Module s14to16_lib
-        ''' <summary>it, or a FormatException when it is not of format fmt (with n items when n >= 0).</summary>
-        Function need(ByVal it As SecsItem, ByVal fmt As Integer, Optional ByVal n As Integer = -1) As SecsItem
-            If it Is Nothing OrElse it.fmt <> fmt OrElse (n >= 0 AndAlso it.Count <> n) Then Throw New FormatException("wrong structure")
-            Return it
-        End Function
-        Function txt(ByVal it As SecsItem) As String
-            Return need(it, SecsItem.F_A).Str()
-        End Function
-        Function num(ByVal it As SecsItem) As Long
-            If it Is Nothing OrElse it.fmt = SecsItem.F_L OrElse it.fmt = SecsItem.F_A OrElse it.Count = 0 Then Throw New FormatException("number expected")
-            Return CLng(it.Value())
-        End Function
         Function arr(Of T)(ByVal it As SecsItem, ByVal mk As Func(Of SecsItem, T)) As T()
-            Return need(it, SecsItem.F_L).items.Select(mk).ToArray()
+            Return chk(it, SecsItem.F_L).items.Select(mk).ToArray()
         End Function
         Function store_ids(ByVal tbl As String) As List(Of String)
             SyncLock DshStore.sync
@@ -36,10 +24,6 @@ Namespace DshEngClass
                 DshStore.table(tbl)(id) = New DshJobRec With {.body = body, .state = state}
             End SyncLock
         End Sub
-        Function reply(ByVal trid As UInteger, ByVal s As Integer, ByVal f As Integer, ByVal body As SecsItem) As Integer
-            If DshEngine.cur Is Nothing Then Return -1
-            Return DshEngine.cur.reply(trid, s, f, body)
-        End Function
     End Module
 
     ''' <summary>A stored control job ("CJ"), process job ("PRJ") or recipe ("RCP"): the request body it came with, and its state.</summary>
@@ -97,7 +81,7 @@ Namespace DshEngClass
         Public text_list As String()
         Public count As Integer
         Public Sub New(ByVal v As SecsItem)
-            text_list = arr(Of String)(v, AddressOf txt)
+            text_list = arr(Of String)(v, AddressOf asc)
             count = text_list.Length
         End Sub
     End Class
@@ -108,8 +92,8 @@ Namespace DshEngClass
         Public slotid_list As Long()
         Public slot_count As Integer
         Public Sub New(ByVal v As SecsItem)
-            carid = txt(need(v, SecsItem.F_L, 2)(0))
-            slotid_list = arr(Of Long)(v(1), AddressOf num)
+            carid = asc(chk(v, SecsItem.F_L, 2)(0))
+            slotid_list = arr(Of Long)(v(1), AddressOf nbr)
             slot_count = slotid_list.Length
         End Sub
     End Class
@@ -119,7 +103,7 @@ Namespace DshEngClass
         Public status As Long
         Public car_slot As DshCarSlotSpec
         Public Sub New(ByVal v As SecsItem)
-            status = num(need(v, SecsItem.F_L, 2)(0))
+            status = nbr(chk(v, SecsItem.F_L, 2)(0))
             car_slot = New DshCarSlotSpec(v(1))
         End Sub
     End Class
@@ -128,7 +112,7 @@ Namespace DshEngClass
     Public Class DshMaterialOutSpec
         Public src_car_slot, dst_car_slot As DshCarSlotSpec
         Public Sub New(ByVal v As SecsItem)
-            src_car_slot = New DshCarSlotSpec(need(v, SecsItem.F_L, 2)(0))
+            src_car_slot = New DshCarSlotSpec(chk(v, SecsItem.F_L, 2)(0))
             dst_car_slot = New DshCarSlotSpec(v(1))
         End Sub
     End Class
@@ -137,7 +121,7 @@ Namespace DshEngClass
         Public ceid_list As Long()
         Public count As Integer
         Public Sub New(ByVal v As SecsItem)
-            ceid_list = arr(Of Long)(v, AddressOf num)
+            ceid_list = arr(Of Long)(v, AddressOf nbr)
             count = ceid_list.Length
         End Sub
     End Class
@@ -148,7 +132,7 @@ Namespace DshEngClass
         Public value As IntPtr
         Public format, size As Integer
         Public Sub New(ByVal v As SecsItem)
-            name = txt(need(v, SecsItem.F_L, 2)(0))
+            name = asc(chk(v, SecsItem.F_L, 2)(0))
             format = v(1).fmt
             size = v(1).Count
             value = DshLib.alloc_value(v(1).data)
@@ -161,7 +145,7 @@ Namespace DshEngClass
         Public value As IntPtr
         Public format As Integer
         Public Sub New(ByVal v As SecsItem)
-            status = num(need(v, SecsItem.F_L, 2)(0))
+            status = nbr(chk(v, SecsItem.F_L, 2)(0))
             format = v(1).fmt
             value = DshLib.alloc_value(v(1).data)
         End Sub
@@ -183,7 +167,7 @@ Namespace DshEngClass
         Public control_rule_list As New DshCtrlRuleList
         Public output_rule_list As New DshOutRuleList
         Public Sub New(ByVal v As SecsItem)
-            prjobid = txt(need(v, SecsItem.F_L, 3)(0))
+            prjobid = asc(chk(v, SecsItem.F_L, 3)(0))
             control_rule_list.control_list = arr(v(1), Function(x) New DshObjPara(x))
             control_rule_list.count = control_rule_list.control_list.Length
             output_rule_list.output_list = arr(v(2), Function(x) New DshStatusPara(x))
@@ -197,8 +181,8 @@ Namespace DshEngClass
         Public state_list As Long()
         Public count As Integer
         Public Sub New(ByVal v As SecsItem)
-            prj_list = arr(v, Function(x) txt(need(x, SecsItem.F_L, 2)(0)))
-            state_list = arr(v, Function(x) num(x(1)))
+            prj_list = arr(v, Function(x) asc(chk(x, SecsItem.F_L, 2)(0)))
+            state_list = arr(v, Function(x) nbr(x(1)))
             count = prj_list.Length
         End Sub
     End Class
@@ -220,11 +204,11 @@ Namespace DshEngClass
         Public prj_state_list As DshPrjStateList
 
         Public Sub New(ByVal a As SecsItem)
-            attrid = txt(need(a, SecsItem.F_L, 2)(0))
+            attrid = asc(chk(a, SecsItem.F_L, 2)(0))
             Dim v = a(1)
             attr_index = CType(Array.IndexOf(names, attrid), DSH_CJ_ATTR_X)
             Select Case attr_index
-                Case DSH_CJ_ATTR_X.OBJID, DSH_CJ_ATTR_X.PROCESS_PLAN : str_data = txt(v)
+                Case DSH_CJ_ATTR_X.OBJID, DSH_CJ_ATTR_X.PROCESS_PLAN : str_data = asc(v)
                 Case DSH_CJ_ATTR_X.RCP_PARA, DSH_CJ_ATTR_X.FPP_PARA : text_list = New DshTextList(v)
                 Case DSH_CJ_ATTR_X.MTRL_OUT_STATUS
                     mtrl_out_status = arr(v, Function(x) New DshMaterialOutStatus(x))
@@ -236,7 +220,7 @@ Namespace DshEngClass
                 Case DSH_CJ_ATTR_X.PROC_CONTROL_SPEC
                     proc_control_spec = arr(v, Function(x) New DshProcControlSpec(x))
                     proc_count = proc_control_spec.Length
-                Case DSH_CJ_ATTR_X.ORDER_MGMT_MODE, DSH_CJ_ATTR_X.START_METHOD : num_data = num(v)
+                Case DSH_CJ_ATTR_X.ORDER_MGMT_MODE, DSH_CJ_ATTR_X.START_METHOD : num_data = nbr(v)
                 Case DSH_CJ_ATTR_X.PRJSTATELIST : prj_state_list = New DshPrjStateList(v)
             End Select
         End Sub
@@ -272,9 +256,9 @@ Namespace DshEngClass
         End Function
 
         Private Sub parse(ByVal b As SecsItem, ByVal f11 As Boolean)
-            need(b, SecsItem.F_L, If(f11, 2, 3))
-            objspec = txt(b(0))
-            If Not f11 Then objtype = txt(b(1))
+            chk(b, SecsItem.F_L, If(f11, 2, 3))
+            objspec = asc(b(0))
+            If Not f11 Then objtype = asc(b(1))
             cjid = objspec.Substring(objspec.LastIndexOf(":"c) + 1)
             Dim l = arr(b(b.Count - 1), Function(x) New DshCjAttr(x))
             attrs = b(b.Count - 1)

@@ -9,9 +9,9 @@ Namespace DshEngClass
         Public rmnscmd As Long
         Public Function decode(ByRef smsg As DSHMSG) As Integer
             Try
-                Dim b = need(SecsItem.FromMsg(smsg), SecsItem.F_L, 2)
-                rmnsspec = txt(b(0))
-                rmnscmd = num(b(1))
+                Dim b = chk(SecsItem.FromMsg(smsg), SecsItem.F_L, 2)
+                rmnsspec = asc(b(0))
+                rmnscmd = nbr(b(1))
                 Return 0
             Catch ex As FormatException
                 Return -1
@@ -26,9 +26,9 @@ Namespace DshEngClass
         Public rmnewns As String = ""
         Public Function decode(ByRef smsg As DSHMSG) As Integer
             Try
-                Dim b = need(SecsItem.FromMsg(smsg), SecsItem.F_L, 2)
-                rmnsspec = txt(b(0))
-                rmnewns = txt(b(1))
+                Dim b = chk(SecsItem.FromMsg(smsg), SecsItem.F_L, 2)
+                rmnsspec = asc(b(0))
+                rmnewns = asc(b(1))
                 Return 0
             Catch ex As FormatException
                 Return -1
@@ -73,11 +73,11 @@ Namespace DshEngClass
         End Function
 
         Private Sub parse(ByVal b As SecsItem)
-            need(b, SecsItem.F_L, 5)
-            dataid = num(b(0))
-            rcpupdt = num(b(1)) <> 0
-            rcpid = txt(b(2))
-            attr_name = arr(b(3), Function(x) txt(need(x, SecsItem.F_L, 2)(0)))
+            chk(b, SecsItem.F_L, 5)
+            dataid = nbr(b(0))
+            rcpupdt = nbr(b(1)) <> 0
+            rcpid = asc(b(2))
+            attr_name = arr(b(3), Function(x) asc(chk(x, SecsItem.F_L, 2)(0)))
             attr_value = arr(b(3), Function(x) x(1).ToString())
             attr_count = attr_name.Length
             If b(4).fmt = SecsItem.F_L Then Throw New FormatException("RCPBODY")
@@ -114,9 +114,9 @@ Namespace DshEngClass
         Public rcpbody As String = ""
         Public Function decode(ByRef smsg As DSHMSG) As Integer
             Try
-                Dim b = need(SecsItem.FromMsg(smsg), SecsItem.F_L, 2)
-                rcpid = txt(b(0))
-                rcpseccode = num(b(1))
+                Dim b = chk(SecsItem.FromMsg(smsg), SecsItem.F_L, 2)
+                rcpid = asc(b(0))
+                rcpseccode = nbr(b(1))
             Catch ex As FormatException
                 Return -1
             End Try

@@ -12,10 +12,10 @@ Namespace DshEngClass
         Public count As Integer
         Public Function decode(ByRef smsg As DSHMSG) As Integer
             Try
-                Dim b = need(SecsItem.FromMsg(smsg), SecsItem.F_L, 4)
-                dataid = num(b(0))
-                prjid = txt(b(1))
-                cmd = txt(b(2))
+                Dim b = chk(SecsItem.FromMsg(smsg), SecsItem.F_L, 4)
+                dataid = nbr(b(0))
+                prjid = asc(b(1))
+                cmd = asc(b(2))
                 list = arr(b(3), Function(x) New DshObjPara(x))
                 count = list.Length
                 Return 0
@@ -55,8 +55,8 @@ Namespace DshEngClass
 
         Public Function decode(ByRef smsg As DSHMSG) As Integer
             Try
-                Dim b = need(SecsItem.FromMsg(smsg), SecsItem.F_L, 7)
-                dataid = num(b(0))
+                Dim b = chk(SecsItem.FromMsg(smsg), SecsItem.F_L, 7)
+                dataid = nbr(b(0))
                 parse(SecsItem.L(b.items.Skip(1).ToArray()))
                 Return 0
             Catch ex As FormatException
@@ -65,22 +65,22 @@ Namespace DshEngClass
         End Function
 
         Private Sub parse(ByVal b As SecsItem)
-            need(b, SecsItem.F_L, 6)
-            prjid = txt(b(0))
-            mf = num(b(1))
+            chk(b, SecsItem.F_L, 6)
+            prjid = asc(b(0))
+            mf = nbr(b(1))
             carid_list.Clear()
             mid_list.Clear()
-            For Each m In need(b(2), SecsItem.F_L).items
-                If m.fmt = SecsItem.F_L Then carid_list.Add(New DshCarSlotSpec(m).carid) Else mid_list.Add(txt(m))
+            For Each m In chk(b(2), SecsItem.F_L).items
+                If m.fmt = SecsItem.F_L Then carid_list.Add(New DshCarSlotSpec(m).carid) Else mid_list.Add(asc(m))
             Next
             carid_count = carid_list.Count
             mid_count = mid_list.Count
-            need(b(3), SecsItem.F_L, 3)
-            prrecipemethod = num(b(3)(0))
-            rcpid = txt(b(3)(1))
-            need(b(3)(2), SecsItem.F_L)
-            prprocessstart = num(b(4)) <> 0
-            pause_ceid_list = arr(Of Long)(b(5), AddressOf num)
+            chk(b(3), SecsItem.F_L, 3)
+            prrecipemethod = nbr(b(3)(0))
+            rcpid = asc(b(3)(1))
+            chk(b(3)(2), SecsItem.F_L)
+            prprocessstart = nbr(b(4)) <> 0
+            pause_ceid_list = arr(Of Long)(b(5), AddressOf nbr)
             ceid_count = pause_ceid_list.Length
             body = b
         End Sub
@@ -132,8 +132,8 @@ Namespace DshEngClass
         Public count As Integer
         Public Function decode(ByRef smsg As DSHMSG) As Integer
             Try
-                Dim b = need(SecsItem.FromMsg(smsg), SecsItem.F_L, 2)
-                dataid = num(b(0))
+                Dim b = chk(SecsItem.FromMsg(smsg), SecsItem.F_L, 2)
+                dataid = nbr(b(0))
                 list = arr(b(1), Function(x) New DshPrj(x))
                 count = list.Length
                 Return 0
@@ -150,7 +150,7 @@ Namespace DshEngClass
         Public count As Integer
         Public Function decode(ByRef smsg As DSHMSG) As Integer
             Try
-                list = arr(Of String)(SecsItem.FromMsg(smsg), AddressOf txt)
+                list = arr(Of String)(SecsItem.FromMsg(smsg), AddressOf asc)
                 count = list.Length
                 Return 0
             Catch ex As FormatException
@@ -168,10 +168,10 @@ Namespace DshEngClass
         Public obj_para As DshObjPara
         Public Function decode(ByRef smsg As DSHMSG) As Integer
             Try
-                Dim b = need(SecsItem.FromMsg(smsg), SecsItem.F_L, 3)
-                cjid = txt(b(0))
-                cmd = num(b(1))
-                para_flag = need(b(2), SecsItem.F_L).Count > 0
+                Dim b = chk(SecsItem.FromMsg(smsg), SecsItem.F_L, 3)
+                cjid = asc(b(0))
+                cmd = nbr(b(1))
+                para_flag = chk(b(2), SecsItem.F_L).Count > 0
                 If para_flag Then obj_para = New DshObjPara(b(2))
                 Return 0
             Catch ex As FormatException

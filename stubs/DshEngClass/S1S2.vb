@@ -4,6 +4,26 @@ Imports System.Threading
 
 Namespace DshEngClass
 
+    ''' <summary>Item checks of the decoders and the reply of a host primary, for every stream.</summary>
+    Friend Module secs_items
+        ''' <summary>it, or a FormatException when it is not of format fmt (-1: any but a list) with n items (-1: any).</summary>
+        Function chk(ByVal it As SecsItem, ByVal fmt As Integer, Optional ByVal n As Integer = -1) As SecsItem
+            If it Is Nothing OrElse (fmt >= 0 AndAlso it.fmt <> fmt) OrElse (fmt < 0 AndAlso it.fmt = SecsItem.F_L) OrElse (n >= 0 AndAlso it.Count <> n) Then Throw New FormatException("wrong structure")
+            Return it
+        End Function
+        Function asc(ByVal it As SecsItem) As String
+            Return chk(it, SecsItem.F_A).Str()
+        End Function
+        Function nbr(ByVal it As SecsItem) As Long
+            If chk(it, -1).fmt = SecsItem.F_A OrElse it.Count = 0 Then Throw New FormatException("number expected")
+            Return CLng(it.Value())
+        End Function
+        Function reply(ByVal trid As UInteger, ByVal s As Integer, ByVal f As Integer, ByVal body As SecsItem) As Integer
+            If DshEngine.cur Is Nothing Then Return -1
+            Return DshEngine.cur.reply(trid, s, f, body)
+        End Function
+    End Module
+
     ''' <summary>Base of the stream 2-10 classes: decode reads a message body (SEMI structure), store access.</summary>
     <Serializable>
     Public Class DshMsgObj
@@ -27,18 +47,6 @@ Namespace DshEngClass
         Public Sub Dispose() Implements IDisposable.Dispose
         End Sub
 
-        ''' <summary>it, or a FormatException when it is not of format fmt (-1: any but a list) with n items (-1: any).</summary>
-        Friend Shared Function chk(ByVal it As SecsItem, ByVal fmt As Integer, Optional ByVal n As Integer = -1) As SecsItem
-            If it Is Nothing OrElse (fmt >= 0 AndAlso it.fmt <> fmt) OrElse (fmt < 0 AndAlso it.fmt = SecsItem.F_L) OrElse (n >= 0 AndAlso it.Count <> n) Then Throw New FormatException("wrong structure")
-            Return it
-        End Function
-        Friend Shared Function asc(ByVal it As SecsItem) As String
-            Return chk(it, SecsItem.F_A).Str()
-        End Function
-        Friend Shared Function nbr(ByVal it As SecsItem) As Long
-            If chk(it, -1).fmt = SecsItem.F_A OrElse it.Count = 0 Then Throw New FormatException("number expected")
-            Return CLng(it.Value())
-        End Function
         ''' <summary>L,n (L,2 NAME VALUE) as parameters.</summary>
         Friend Shared Function paras(ByVal it As SecsItem) As List(Of DshPara)
             Return chk(it, SecsItem.F_L).items.Select(Function(p) New DshPara(asc(chk(p, SecsItem.F_L, 2)(0)), p(1))).ToList()
@@ -81,14 +89,9 @@ Namespace DshEngClass
             Next
             Return 0
         End Function
-
-        Friend Shared Function reply(ByVal trid As UInteger, ByVal s As Integer, ByVal f As Integer, ByVal body As SecsItem) As Integer
-            If DshEngine.cur Is Nothing Then Return -1
-            Return DshEngine.cur.reply(trid, s, f, body)
-        End Function
     End Class
 
-    ''' <summary>A named value: value points at its data bytes (format, size in bytes).</summary>
+    ''' <summary>A named value: value points at its data bytes (format, size in elements).</summary>
     Public Class DshPara
         Public name As String
         Public value As IntPtr
@@ -117,10 +120,10 @@ Namespace DshEngClass
             Me.f = f
         End Sub
         Public Function response(ByVal trid As UInteger, ByVal ack As Integer) As Integer
-            Return DshMsgObj.reply(trid, s, f, SecsItem.Bin(ack))
+            Return reply(trid, s, f, SecsItem.Bin(ack))
         End Function
         Public Function response(ByVal trid As UInteger, ByVal rsp As DshRspBase) As Integer
-            Return DshMsgObj.reply(trid, s, f, rsp.body())
+            Return reply(trid, s, f, rsp.body())
         End Function
         Public Sub Dispose() Implements IDisposable.Dispose
         End Sub

@@ -89,13 +89,7 @@ Public Class HostLink
         Dim m As New HostMsg With {.s = s, .f = f, .wbit = wbit, .body = body, .sys = new_sys()}
         send_data(m)
         If Not wbit Then Return Nothing
-        Dim r As HostMsg = Nothing
-        wait_until(Function()
-                       SyncLock replies
-                           Return replies.TryGetValue(m.sys, r)
-                       End SyncLock
-                   End Function, timeout_ms)
-        Return r
+        Return wait_reply(m.sys, timeout_ms)
     End Function
 
     ''' <summary>Sends a raw body (for malformed messages).</summary>
@@ -103,6 +97,11 @@ Public Class HostLink
         Dim sys = new_sys()
         log("--> S" & s & "F" & f & " W <raw " & BitConverter.ToString(body) & ">" & vbLf & ".")
         frame(0, s Or &H80, f, 0, sys, body)
+        Return wait_reply(sys, timeout_ms)
+    End Function
+
+    ''' <summary>The reply with system bytes sys, waiting up to timeout_ms; Nothing on timeout.</summary>
+    Private Function wait_reply(ByVal sys As UInteger, ByVal timeout_ms As Integer) As HostMsg
         Dim r As HostMsg = Nothing
         wait_until(Function()
                        SyncLock replies

@@ -1,16 +1,12 @@
 ''' <summary>Jobs 1-8 and 10-13 of the panel, through formMain's own buttons.</summary>
 <TestFixture>
 Public Class PanelTests
-    Private Shared Function lamp(ByVal b As Control) As Drawing.Color
-        Return Rig.ui(Function() b.BackColor)
-    End Function
-
     <Test, Order(1)>
     Public Sub J01_StartOpensLogWithBlackLampsAndRestoresBackup()
         Dim f As formMain = Rig.main
         Assert.IsTrue(Rig.ui(Function() f.fLog.Visible))
-        For Each b As Control In {Rig.ctl("lampHSMS"), Rig.ctl("lampGEMconnection"), Rig.ctl("lampLoad"), Rig.ctl("lampProc"), Rig.ctl("lampUnload")}
-            Assert.AreEqual(Drawing.Color.Black, lamp(b))
+        For Each b As String In {"lampHSMS", "lampGEMconnection", "lampLoad", "lampProc", "lampUnload"}
+            Assert.AreEqual(Drawing.Color.Black, Rig.lamp(b))
         Next
         Assert.AreEqual(1, Rig.ui(Function() f.cbBkUp.SelectedIndex), "backup.txt holds 1")
         Assert.IsFalse(Rig.ui(Function() f.f_debug.Visible))
@@ -23,8 +19,8 @@ Public Class PanelTests
         Dim f As formMain = Rig.main
         StringAssert.Contains("* start_engine result is OK", Rig.log_since(mark))
         StringAssert.Contains(" * setup_eq_start() end", Rig.log_since(mark))
-        Assert.IsTrue(Rig.host.wait_until(Function() lamp(Rig.ctl("lampHSMS")) = Drawing.Color.Lime, 5000))
-        Assert.AreEqual(Drawing.Color.Lime, lamp(Rig.ctl("lampGEMconnection")))
+        Assert.IsTrue(Rig.host.wait_until(Function() Rig.lamp("lampHSMS") = Drawing.Color.Lime, 5000))
+        Assert.AreEqual(Drawing.Color.Lime, Rig.lamp("lampGEMconnection"))
         Assert.Greater(f.ceid_list.count, 2)
         Assert.Greater(f.alid_list.count, 1)
         Assert.IsFalse(Rig.ui(Function() f.btnStart.Enabled))
@@ -35,7 +31,7 @@ Public Class PanelTests
         Rig.start_engine()
         Dim f As formMain = Rig.main
         Rig.click(f.btnDisable)
-        Assert.IsTrue(Rig.host.wait_until(Function() lamp(Rig.ctl("lampGEMconnection")) = Drawing.Color.Black, 5000))
+        Assert.IsTrue(Rig.host.wait_until(Function() Rig.lamp("lampGEMconnection") = Drawing.Color.Black, 5000))
         Assert.IsTrue(Rig.ui(Function() f.btnEnable.Enabled AndAlso Not f.btnDisable.Enabled))
         ' The host denies S1F13, so the enable stays pending until it is cancelled.
         Rig.host.commack = 1
@@ -103,7 +99,7 @@ Public Class PanelTests
         Dim f As formMain = Rig.main
         Rig.click(Rig.ctl("btnStop"))
         Assert.IsFalse(f.engine_state)
-        Assert.AreEqual(Drawing.Color.Black, lamp(Rig.ctl("lampGEMconnection")))
+        Assert.AreEqual(Drawing.Color.Black, Rig.lamp("lampGEMconnection"))
         Assert.IsTrue(Rig.host.wait_until(Function() Not Rig.host.selected, 5000), "connection closed")
         Assert.IsTrue(Rig.ui(Function() f.btnStart.Enabled AndAlso Not Rig.ctl("grbOperation").Enabled))
     End Sub

@@ -75,6 +75,21 @@ Public Class Rig
         Return ui(Function() main.Controls.Find(name, True)(0))
     End Function
 
+    ''' <summary>The colour of one of formMain's lamps, by name.</summary>
+    Public Shared Function lamp(ByVal name As String) As Drawing.Color
+        Return ui(Function() ctl(name).BackColor)
+    End Function
+
+    ''' <summary>Sends SxFy from the host (engine started) and gives the reply's body; mark is the log position before it.</summary>
+    Public Shared Function ask(ByVal s As Integer, ByVal f As Integer, ByVal body As SecsItem, Optional ByRef mark As Integer = 0) As SecsItem
+        start_engine()
+        mark = log_mark()
+        Dim r As HostMsg = host.send(s, f, body)
+        Assert.IsNotNull(r, "reply to S" & s & "F" & f)
+        Assert.AreEqual(f + 1, r.f)
+        Return r.body
+    End Function
+
     Public Shared Sub click(ByVal b As Control)
         ui(Sub() CType(b, Button).PerformClick())
     End Sub

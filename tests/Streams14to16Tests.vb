@@ -1,24 +1,8 @@
 ''' <summary>Jobs 32-43: control jobs, recipes and process jobs sent by the host stand-in.</summary>
 <TestFixture>
 Public Class Streams14to16Tests
-    Private Shared Function A(ByVal s As String) As SecsItem
-        Return SecsItem.A(s)
-    End Function
-    Private Shared Function L(ByVal ParamArray x() As SecsItem) As SecsItem
-        Return SecsItem.L(x)
-    End Function
     Private Shared Function n(ByVal it As SecsItem) As Long
         Return CLng(it.Value())
-    End Function
-
-    ''' <summary>Sends SxFy and returns the reply body; mark is the log position before it.</summary>
-    Private Shared Function ask(ByVal s As Integer, ByVal f As Integer, ByVal body As SecsItem, Optional ByRef mark As Integer = 0) As SecsItem
-        Rig.start_engine()
-        mark = Rig.log_mark()
-        Dim r As HostMsg = Rig.host.send(s, f, body)
-        Assert.IsNotNull(r, "reply to S" & s & "F" & f)
-        Assert.AreEqual(f + 1, r.f)
-        Return r.body
     End Function
 
     Private Shared Sub logged(ByVal mark As Integer, ByVal ParamArray texts() As String)
@@ -48,7 +32,7 @@ Public Class Streams14to16Tests
             L(A("PauseEvent"), L(SecsItem.U4(3001), SecsItem.U4(3006))), L(A("StartMethod"), SecsItem.Bool(True)),
             L(A("ProcessingCtrlSpec"), L(L(A("PJ-1"), L(L(A("Temp"), SecsItem.N(SecsItem.F_U2, 350))), L(L(SecsItem.U1(1), A("OUT")))))),
             L(A("MtrlOutSpec"), L(L(L(A("CAR1"), L(SecsItem.U1(1), SecsItem.U1(2))), L(A("CAR2"), L(SecsItem.U1(3)))))))
-        Dim r As SecsItem = ask(14, 9, L(A("EQ:CJ-T1"), A("ControlJob"), attrs), mark)
+        Dim r As SecsItem = Rig.ask(14, 9, L(A("EQ:CJ-T1"), A("ControlJob"), attrs), mark)
         Assert.AreEqual("EQ:CJ-T1", r(0).Str())
         Assert.AreEqual(0, n(r(2)(0)))
         logged(mark, "objid      = CJ-T1", "0. 3001  CarrierArrived", "1. 3006  ProcessStarted", "start method = True",
@@ -58,10 +42,10 @@ Public Class Streams14to16Tests
 
     <Test>
     Public Sub J33_S14F11_DeletesControlJob()
-        ask(14, 9, L(A("CJ-T2"), A("ControlJob"), L(L(A("ObjID"), A("CJ-T2")))))
+        Rig.ask(14, 9, L(A("CJ-T2"), A("ControlJob"), L(L(A("ObjID"), A("CJ-T2")))))
         CollectionAssert.Contains(DshCj.ids(), "CJ-T2")
         Dim mark As Integer
-        Dim r As SecsItem = ask(14, 11, L(A("CJ-T2"), L()), mark)
+        Dim r As SecsItem = Rig.ask(14, 11, L(A("CJ-T2"), L()), mark)
         Assert.AreEqual(0, n(r(1)(0)))
         logged(mark, "S14F11 : Delete Object Request(Cj)", "objid      = CJ-T2")
         CollectionAssert.DoesNotContain(DshCj.ids(), "CJ-T2")
@@ -70,7 +54,7 @@ Public Class Streams14to16Tests
     <Test>
     Public Sub J34_S14F19_GenericService()
         Dim mark As Integer
-        Dim r As SecsItem = ask(14, 19, L(SecsItem.U4(1), A("OP1"), A("EQ"), A("Svc1"), L(L(A("P1"), SecsItem.U4(5)), L(A("P2"), A("x")))), mark)
+        Dim r As SecsItem = Rig.ask(14, 19, L(SecsItem.U4(1), A("OP1"), A("EQ"), A("Svc1"), L(L(A("P1"), SecsItem.U4(5)), L(A("P2"), A("x")))), mark)
         Assert.AreEqual(2, r(0).Count)
         Assert.AreEqual(0, n(r(1)(0)))
         logged(mark, "svcname = Svc1", "1. spname = P2", "spval  = 5")
@@ -79,7 +63,7 @@ Public Class Streams14to16Tests
     <Test>
     Public Sub J35_S15F3_RecipeNamespaceAction()
         Dim mark As Integer
-        Dim r As SecsItem = ask(15, 3, L(A("NS1"), SecsItem.U1(1)), mark)
+        Dim r As SecsItem = Rig.ask(15, 3, L(A("NS1"), SecsItem.U1(1)), mark)
         Assert.AreEqual(0, n(r(0)))
         Assert.AreEqual(0, r(1).Count)
         logged(mark, "rmnsspec = NS1", "rmnscmd  = 1")
@@ -87,20 +71,20 @@ Public Class Streams14to16Tests
 
     <Test>
     Public Sub J36_S15F5_RenamesRecipe()
-        ask(15, 13, rcp("RCP-T2", "B2"))
+        Rig.ask(15, 13, rcp("RCP-T2", "B2"))
         Dim mark As Integer
-        Dim r As SecsItem = ask(15, 5, L(A("RCP-T2"), A("RCP-T3")), mark)
+        Dim r As SecsItem = Rig.ask(15, 5, L(A("RCP-T2"), A("RCP-T3")), mark)
         Assert.AreEqual(0, n(r(0)))
         logged(mark, "rmnewns  = RCP-T3")
         CollectionAssert.Contains(DshRecipe.ids(), "RCP-T3")
         CollectionAssert.DoesNotContain(DshRecipe.ids(), "RCP-T2")
-        Assert.AreEqual(1, n(ask(15, 5, L(A("RCP-T2"), A("RCP-T4")))(0)), "no such recipe")
+        Assert.AreEqual(1, n(Rig.ask(15, 5, L(A("RCP-T2"), A("RCP-T4")))(0)), "no such recipe")
     End Sub
 
     <Test>
     Public Sub J37_S15F13_StoresRecipe()
         Dim mark As Integer
-        Dim r As SecsItem = ask(15, 13, rcp("RCP-T1", "BODY-1"), mark)
+        Dim r As SecsItem = Rig.ask(15, 13, rcp("RCP-T1", "BODY-1"), mark)
         Assert.AreEqual(0, n(r(0)))
         logged(mark, "rcpid      = RCP-T1", "0. Temp = 300", "rcpbody    = BODY-1")
         CollectionAssert.Contains(DshRecipe.ids(), "RCP-T1")
@@ -108,9 +92,9 @@ Public Class Streams14to16Tests
 
     <Test>
     Public Sub J38_S15F17_ReturnsStoredBody()
-        ask(15, 13, rcp("RCP-T5", "BODY-5"))
+        Rig.ask(15, 13, rcp("RCP-T5", "BODY-5"))
         Dim mark As Integer
-        Dim r As SecsItem = ask(15, 17, L(A("RCP-T5"), SecsItem.Bin(2)), mark)
+        Dim r As SecsItem = Rig.ask(15, 17, L(A("RCP-T5"), SecsItem.Bin(2)), mark)
         Assert.AreEqual("BODY-5", r(0).Str())
         Assert.AreEqual(0, n(r(1)(0)))
         logged(mark, "rcpid      = RCP-T5")
@@ -119,7 +103,7 @@ Public Class Streams14to16Tests
     <Test>
     Public Sub J39_S16F5_ProcessJobCommand()
         Dim mark As Integer
-        Dim r As SecsItem = ask(16, 5, L(SecsItem.U4(1), A("PJ-T1"), A("START"), L(L(A("P1"), SecsItem.U4(7)), L(A("P2"), A("v")))), mark)
+        Dim r As SecsItem = Rig.ask(16, 5, L(SecsItem.U4(1), A("PJ-T1"), A("START"), L(L(A("P1"), SecsItem.U4(7)), L(A("P2"), A("v")))), mark)
         Assert.AreEqual("PJ-T1", r(0).Str())
         Assert.AreEqual(1, n(r(1)(0)))
         logged(mark, "command  = START", "1. cpname = P2", "cpval  = 7")
@@ -128,7 +112,7 @@ Public Class Streams14to16Tests
     <Test>
     Public Sub J40_S16F11_CreatesProcessJob()
         Dim mark As Integer
-        Dim r As SecsItem = ask(16, 11, prj_create("PJ-T2"), mark)
+        Dim r As SecsItem = Rig.ask(16, 11, prj_create("PJ-T2"), mark)
         Assert.AreEqual("PJ-T2", r(0).Str())
         Assert.AreEqual(1, n(r(1)(0)))
         Assert.AreEqual(0, r(1)(1).Count)
@@ -139,7 +123,7 @@ Public Class Streams14to16Tests
     <Test>
     Public Sub J41_S16F15_MultiCreate()
         Dim mark As Integer
-        Dim r As SecsItem = ask(16, 15, L(SecsItem.U4(1), L(prj("PJ-M1"), prj("PJ-M2"))), mark)
+        Dim r As SecsItem = Rig.ask(16, 15, L(SecsItem.U4(1), L(prj("PJ-M1"), prj("PJ-M2"))), mark)
         Assert.AreEqual(2, r(0).Count)
         Assert.AreEqual("PJ-M2", r(0)(1).Str())
         Assert.AreEqual(1, n(r(1)(0)))
@@ -148,10 +132,10 @@ Public Class Streams14to16Tests
 
     <Test>
     Public Sub J42_S16F17_DequeuesProcessJobs()
-        ask(16, 11, prj_create("PJ-D1"))
-        ask(16, 11, prj_create("PJ-D2"))
+        Rig.ask(16, 11, prj_create("PJ-D1"))
+        Rig.ask(16, 11, prj_create("PJ-D2"))
         Dim mark As Integer
-        Dim r As SecsItem = ask(16, 17, L(A("PJ-D1"), A("PJ-D2")), mark)
+        Dim r As SecsItem = Rig.ask(16, 17, L(A("PJ-D1"), A("PJ-D2")), mark)
         Assert.AreEqual(2, r(0).Count)
         Assert.AreEqual(1, n(r(1)(0)))
         logged(mark, "prj_count = 2", "1. prjid   = PJ-D2")
@@ -161,7 +145,7 @@ Public Class Streams14to16Tests
     <Test>
     Public Sub J43_S16F27_ControlJobCommand()
         Dim mark As Integer
-        Dim r As SecsItem = ask(16, 27, L(A("CJ-T1"), SecsItem.U1(1), L(A("P1"), SecsItem.U4(9))), mark)
+        Dim r As SecsItem = Rig.ask(16, 27, L(A("CJ-T1"), SecsItem.U1(1), L(A("P1"), SecsItem.U4(9))), mark)
         Assert.AreEqual(1, n(r(0)))
         Assert.AreEqual(0, r(1).Count)
         logged(mark, "cjid    = CJ-T1", "cpname = P1", "cpval  = 9")

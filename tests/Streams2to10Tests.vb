@@ -1,12 +1,6 @@
 ''' <summary>Jobs 14-31: host messages of streams 1-10 sent by the host stand-in, and their decode-error answers.</summary>
 <TestFixture>
 Public Class Streams2to10Tests
-    Private Shared Function A(ByVal s As String) As SecsItem
-        Return SecsItem.A(s)
-    End Function
-    Private Shared Function L(ByVal ParamArray x() As SecsItem) As SecsItem
-        Return SecsItem.L(x)
-    End Function
     Private Shared Function U(ByVal ParamArray v() As Object) As SecsItem
         Return SecsItem.U1(v)
     End Function
@@ -16,15 +10,12 @@ Public Class Streams2to10Tests
 
     ''' <summary>Sends SxFy, checks the log lines, returns the first value of the reply's ack.</summary>
     Private Shared Function ask(ByVal s As Integer, ByVal f As Integer, ByVal body As SecsItem, ByVal ParamArray texts() As String) As Long
-        Rig.start_engine()
-        Dim mark As Integer = Rig.log_mark()
-        Dim r As HostMsg = Rig.host.send(s, f, body)
-        Assert.IsNotNull(r, "reply to S" & s & "F" & f)
-        Assert.AreEqual(f + 1, r.f)
+        Dim mark As Integer
+        Dim b As SecsItem = Rig.ask(s, f, body, mark)
         For Each t As String In texts
             Assert.IsTrue(Rig.wait_log(t, mark, 5000), "log: " & t)
         Next
-        Return CLng(If(r.body.fmt = SecsItem.F_L, r.body(0), r.body).Value())
+        Return CLng(If(b.fmt = SecsItem.F_L, b(0), b).Value())
     End Function
 
     <Test>

@@ -6,14 +6,6 @@ Imports DshEngClass
 Public Class WpTests
     Private Shared n As Integer         ' host messages already looked at
 
-    Private Shared Function L(ByVal ParamArray x() As SecsItem) As SecsItem
-        Return SecsItem.L(x)
-    End Function
-
-    Private Shared Function lamp(ByVal name As String) As Drawing.Color
-        Return Rig.ui(Function() Rig.main.Controls.Find(name, True)(0).BackColor)
-    End Function
-
     ''' <summary>Waits for the S6F11 of ceid that comes after the messages looked at.</summary>
     Private Shared Sub ce(ByVal ceid As Integer, Optional ByVal ms As Integer = 10000)
         Dim m = Rig.host.wait_for(Function(x) x.s = 6 AndAlso x.f = 11 AndAlso CInt(x.body(1).Value()) = ceid, ms, n)
@@ -48,7 +40,7 @@ Public Class WpTests
                            L(SecsItem.A("ContentMap"), L(L(SecsItem.A("LOT1"), SecsItem.A(cid & ".1")), L(SecsItem.A("LOT1"), SecsItem.A(cid & ".2")))),
                            L(SecsItem.A("SlotMap"), L(SecsItem.U1(3), SecsItem.U1(3)))), 0)
         ce(3003)
-        Assert.AreEqual(Drawing.Color.Lime, lamp("lampProc"), "process busy")
+        Assert.AreEqual(Drawing.Color.Lime, Rig.lamp("lampProc"), "process busy")
         host(15, 13, L(SecsItem.U4(1), SecsItem.Bool(False), SecsItem.A("RCP-" & cid), L(), SecsItem.A("body")), 0)
         ce(3004)
         host(16, 11, L(SecsItem.U4(1), SecsItem.A("PJ-" & cid), SecsItem.Bin(13), L(L(SecsItem.A(cid), L(SecsItem.U1(1), SecsItem.U1(2)))),
@@ -79,7 +71,7 @@ Public Class WpTests
         Next
         ce(3001)
         Assert.AreEqual(4, DshWpInfo.get_load_state())
-        Assert.AreEqual(Drawing.Color.Lime, lamp("lampLoad"))
+        Assert.AreEqual(Drawing.Color.Lime, Rig.lamp("lampLoad"))
         carrier("CAR1", True)
         ' the next carrier is loaded
         Dim mark As Integer = Rig.log_mark()
@@ -118,7 +110,7 @@ Public Class WpTests
         Dim f As formMain = Rig.main
         Rig.click(f.btnWpStop)
         Assert.IsTrue(Rig.host.wait_until(Function() DshWpInfo.get_load_state() = -1 AndAlso DshWpInfo.get_proc_state() = -1 AndAlso DshWpInfo.get_unload_state() = -1, 3000))
-        Assert.AreEqual(Drawing.Color.Black, lamp("lampLoad"))
+        Assert.AreEqual(Drawing.Color.Black, Rig.lamp("lampLoad"))
         Assert.IsTrue(Rig.ui(Function() f.btnWpStart.Enabled AndAlso Not f.btnWpStop.Enabled))
     End Sub
 

@@ -136,7 +136,7 @@ Public Class formDgv
                 formMain.fm.OutLog("  S10F1 send ei = " & ei.ToString & " text = " & txtText.Text)
             Case K_SENDREQ
                 Dim body As SecsItem = Nothing
-                If key = "S1F13" Then body = SecsItem.L(SecsItem.A(DshEngine.cur.conf_value("MDLN", "DSHEQ")), SecsItem.A(DshEngine.cur.conf_value("SOFTREV", "1.0")))
+                If key = "S1F13" Then body = DshEngine.cur.s1f13_body()
                 Dim sf As String() = key.Substring(1).Split("F"c)
                 ei = DshEngine.cur.send_msg(CInt(sf(0)), CInt(sf(1)), body, True, block, rep, reply_logger("S" & sf(0) & "F" & (CInt(sf(1)) + 1).ToString))
                 formMain.fm.OutLog("  " & key & " send ei = " & ei.ToString)
@@ -241,11 +241,7 @@ Public Class formDgv
             Case K_EC To K_V
                 disp_ce_info.disp_DshV_Value(New DshV_Value(CUInt(key), DshV.item_of(CUInt(key))), 0, 0)
             Case K_CE
-                Dim c As New DshCeContent(CUInt(key))
-                For Each rpid As UInteger In New DshCE(CUInt(key)).links
-                    c.rp_list.Add(New DshRpContent(rpid))
-                Next
-                disp_ce_info.disp_DshCeContent(c)
+                disp_ce_info.disp_DshCeContent(New DshCE(CUInt(key)).content())
             Case K_RP
                 disp_ce_info.disp_DshRpContent(New DshRpContent(CUInt(key)))
             Case K_AL

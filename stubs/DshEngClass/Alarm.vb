@@ -2,26 +2,22 @@
 Namespace DshEngClass
 
     Public Class DshAlarm
+        Inherits DshIdObj
         Public alid As UInteger
-        Public name As String = ""
         Public altx As String = ""
         Public alcd As Byte
         ''' <summary>1 while the alarm is set, 0 while cleared (kept in table "AL_ON").</summary>
         Public on_off As Integer
 
         Public Sub New(ByVal alid As UInteger)
+            MyBase.New("AL", alid)
             Me.alid = alid
-            Dim o As Object = Nothing
+            altx = name
+            If links.Count > 0 Then alcd = CByte(links(0) And &H7FUI)
             Dim st As Object = Nothing
             SyncLock DshStore.sync
-                DshStore.table("AL").TryGetValue(alid.ToString(), o)
                 DshStore.table("AL_ON").TryGetValue(alid.ToString(), st)
             End SyncLock
-            If o IsNot Nothing Then
-                name = CType(o, DshIdDef).name
-                altx = name
-                If CType(o, DshIdDef).links.Count > 0 Then alcd = CByte(CType(o, DshIdDef).links(0) And &H7FUI)
-            End If
             If st IsNot Nothing Then on_off = CInt(st)
             If on_off <> 0 Then alcd = alcd Or CByte(&H80)
         End Sub

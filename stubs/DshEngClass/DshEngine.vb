@@ -259,6 +259,11 @@ Namespace DshEngClass
             Return 0
         End Function
 
+        ''' <summary>The equipment's S1F13: L,2 &lt;MDLN&gt; &lt;SOFTREV&gt; of comm.def.</summary>
+        Public Function s1f13_body() As SecsItem
+            Return SecsItem.L(SecsItem.A(conf_value("MDLN", "DSHEQ")), SecsItem.A(conf_value("SOFTREV", "1.0")))
+        End Function
+
         ''' <summary>Sends S1F13 until the host answers S1F14 with COMMACK 0; then callback(0, upara).</summary>
         Public Function enable(ByVal callback As DshCallback.callback_enable, ByVal upara As UInteger) As Integer
             If comm_state <> 0 Then Return -1
@@ -269,8 +274,7 @@ Namespace DshEngClass
                                      While running AndAlso gen = enable_gen
                                          If selected Then
                                              Dim rep As SecsItem = Nothing
-                                             Dim body = SecsItem.L(SecsItem.A(conf_value("MDLN", "DSHEQ")), SecsItem.A(conf_value("SOFTREV", "1.0")))
-                                             If send_msg(1, 13, body, True, True, rep, Nothing) = 0 AndAlso gen = enable_gen AndAlso
+                                             If send_msg(1, 13, s1f13_body(), True, True, rep, Nothing) = 0 AndAlso gen = enable_gen AndAlso
                                                  rep IsNot Nothing AndAlso rep.Count > 0 AndAlso CLng(rep(0).Value()) = 0 Then
                                                  comm_state = 2
                                                  callback(0, upara)

@@ -172,6 +172,15 @@ Namespace DshEngClass
             MyBase.New("CE", ceid)
         End Sub
 
+        ''' <summary>The CE with its linked reports and their variables' current values.</summary>
+        Public Function content() As DshCeContent
+            Dim c As New DshCeContent(id)
+            For Each rpid In links
+                c.rp_list.Add(New DshRpContent(rpid))
+            Next
+            Return c
+        End Function
+
         ''' <summary>
         ''' Sends the CE as S6F11 with its linked reports and their variables' values, as
         ''' DshEngine.send_msg does (block or not). content receives what was sent.
@@ -179,16 +188,14 @@ Namespace DshEngClass
         Public Function send(ByVal block As Boolean, ByRef content As DshCeContent, ByVal callback As Action(Of Integer, SecsItem)) As Integer
             Dim eng = DshEngine.cur
             If eng Is Nothing Then Return -1
-            content = New DshCeContent(id)
+            content = Me.content()
             Dim rps As New List(Of SecsItem)
-            For Each rpid In links
-                Dim rc As New DshRpContent(rpid)
-                content.rp_list.Add(rc)
+            For Each rc In content.rp_list
                 Dim vs As New List(Of SecsItem)
                 For Each v In rc.v_list
                     vs.Add(DshV.item_of(v.vid))
                 Next
-                rps.Add(SecsItem.L(SecsItem.U4(rpid), SecsItem.L(vs.ToArray())))
+                rps.Add(SecsItem.L(SecsItem.U4(rc.rpid), SecsItem.L(vs.ToArray())))
             Next
             Static dataid As UInteger = 0
             dataid += 1UI

@@ -91,7 +91,6 @@ Namespace DshEngClass
         Private running As Boolean = False
         Private poll_handler As DshCallback.DshMsgPollEventHandler
         Private pri_msgs As New HashSet(Of Integer)
-        Private reserved As New Dictionary(Of String, UInteger)
         Private next_trid As UInteger = 0
         Private next_sys As UInteger = 0
         Private ReadOnly open_trans As New Dictionary(Of UInteger, Byte())
@@ -229,22 +228,22 @@ Namespace DshEngClass
             If running Then [stop]()
         End Sub
 
-        Private Function reserve(ByVal kind As String, ByVal tbl As String, ByVal idx As Integer, ByVal id As UInteger) As Integer
+        ''' <summary>0 when equip.cnf defines id as a kind (CE, EC or SV), else -1.</summary>
+        Private Function reserve(ByVal kind As String, ByVal tbl As String, ByVal id As UInteger) As Integer
             Dim t = DshStore.table(tbl)
             If Not t.ContainsKey(id.ToString()) Then Return -1
             If tbl = "V" AndAlso CType(t(id.ToString()), DshVarDef).kind <> kind Then Return -1
-            reserved(kind & idx.ToString()) = id
             Return 0
         End Function
 
         Public Function set_reserved_ceid(ByVal idx As Integer, ByVal ceid As UInteger) As Integer
-            Return reserve("CE", "CE", idx, ceid)
+            Return reserve("CE", "CE", ceid)
         End Function
         Public Function set_reserved_ecid(ByVal idx As Integer, ByVal ecid As UInteger) As Integer
-            Return reserve("EC", "V", idx, ecid)
+            Return reserve("EC", "V", ecid)
         End Function
         Public Function set_reserved_svid(ByVal idx As Integer, ByVal svid As UInteger) As Integer
-            Return reserve("SV", "V", idx, svid)
+            Return reserve("SV", "V", svid)
         End Function
 
         ''' <summary>Registers a primary that the host may send: it reaches the poll handler.</summary>

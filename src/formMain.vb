@@ -1045,6 +1045,7 @@ Public Class formMain
 
     Private Sub btnFocusLog_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnFocusLog.Click
         Me.fLog.Focus()
+        Me.fLog.BringToFront()
         Me.Focus()
     End Sub
 

@@ -49,7 +49,7 @@ Class s3f17_proc
                     Call S3F17_ProceedWithCarrier(info)
                 Case Else
                     OutLog("  ??? action 不明")
-                    drc.caack = 1
+                    ack = 1
             End Select
             If ack = 0 Then
                 OutLog("*** check carrier state ***")

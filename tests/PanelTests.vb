@@ -1,4 +1,4 @@
-''' <summary>Jobs 1-8 and 10-13 of the panel, through formMain's own buttons.</summary>
+''' <summary>Jobs 1-8 and 11-13 of the panel, through formMain's own buttons.</summary>
 <TestFixture>
 Public Class PanelTests
     <Test, Order(1)>
@@ -56,9 +56,14 @@ Public Class PanelTests
     End Sub
 
     <Test, Order(5)>
-    Public Sub J07_LogToFrontKeepsLogShown()
-        Rig.click(Rig.main.btnFocusLog)
-        Assert.IsTrue(Rig.ui(Function() Rig.main.fLog.Visible AndAlso Rig.main.fLog.WindowState = FormWindowState.Normal))
+    Public Sub J07_LogToFrontRaisesLogOverTheDebugWindow()
+        Dim f As formMain = Rig.main
+        Rig.click(f.btnDebug)
+        Rig.ui(Sub() f.f_debug.BringToFront())
+        Assert.IsTrue(Rig.stacked_over(f.f_debug, f.fLog), "debug window over the log")
+        Rig.click(f.btnFocusLog)
+        Assert.IsTrue(Rig.stacked_over(f.fLog, f.f_debug), "log over the debug window")
+        Rig.ui(Sub() f.f_debug.Close())
     End Sub
 
     <Test, Order(6)>
@@ -67,6 +72,7 @@ Public Class PanelTests
         IO.Directory.CreateDirectory(dst)
         Dim exe As String = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "logmon2", "logmon2.exe")
         IO.File.Copy(exe, IO.Path.Combine(dst, "logmon2.exe"), True)
+        Dim before As List(Of Integer) = Process.GetProcessesByName("logmon2").Select(Function(p) p.Id).ToList()
         Dim mark As Integer = Rig.log_mark()
         Rig.click(Rig.main.btnHSMSMon)
         StringAssert.Contains(" My Host Name = " & Net.Dns.GetHostName(), Rig.log_since(mark))
@@ -74,7 +80,7 @@ Public Class PanelTests
         Threading.Thread.Sleep(3000)
         Rig.click(Rig.main.btnHSMSMon)
         StringAssert.Contains("logmon2.exe は既に動作中です", Rig.log_since(mark))
-        For Each p As Process In Process.GetProcessesByName("logmon2")
+        For Each p As Process In Process.GetProcessesByName("logmon2").Where(Function(q) Not before.Contains(q.Id))
             p.Kill()
         Next
     End Sub

@@ -122,4 +122,49 @@ Public Class Rig
         End While
         Return True
     End Function
+
+    ''' <summary>Whether the X server stacks a's window over b's, waiting up to 5 s for it to catch up.</summary>
+    Public Shared Function stacked_over(ByVal a As Form, ByVal b As Form) As Boolean
+        Dim d As IntPtr = XOpenDisplay(IntPtr.Zero)
+        Try
+            Dim root As IntPtr = XDefaultRootWindow(d)
+            Dim sw As Stopwatch = Stopwatch.StartNew()
+            Do
+                Dim order As List(Of IntPtr) = x_children(d, root, Nothing)
+                If order.IndexOf(x_top(d, root, ui(Function() a.Handle))) > order.IndexOf(x_top(d, root, ui(Function() b.Handle))) Then Return True
+                Thread.Sleep(50)
+            Loop While sw.ElapsedMilliseconds < 5000
+            Return False
+        Finally
+            XCloseDisplay(d)
+        End Try
+    End Function
+
+    ''' <summary>The child of the root window that holds w.</summary>
+    Private Shared Function x_top(ByVal d As IntPtr, ByVal root As IntPtr, ByVal w As IntPtr) As IntPtr
+        Dim parent As IntPtr
+        Do
+            x_children(d, w, parent)
+            If parent = root Then Return w
+            w = parent
+        Loop
+    End Function
+
+    ''' <summary>w's children from the bottom of the stack to its top.</summary>
+    Private Shared Function x_children(ByVal d As IntPtr, ByVal w As IntPtr, ByRef parent As IntPtr) As List(Of IntPtr)
+        Dim root, ch As IntPtr, n As Integer
+        XQueryTree(d, w, root, parent, ch, n)
+        Dim l As New List(Of IntPtr)
+        For i As Integer = 0 To n - 1
+            l.Add(Runtime.InteropServices.Marshal.ReadIntPtr(ch, i * IntPtr.Size))
+        Next
+        If ch <> IntPtr.Zero Then XFree(ch)
+        Return l
+    End Function
+
+    Private Declare Function XOpenDisplay Lib "libX11.so.6" (ByVal name As IntPtr) As IntPtr
+    Private Declare Function XCloseDisplay Lib "libX11.so.6" (ByVal d As IntPtr) As Integer
+    Private Declare Function XDefaultRootWindow Lib "libX11.so.6" (ByVal d As IntPtr) As IntPtr
+    Private Declare Function XQueryTree Lib "libX11.so.6" (ByVal d As IntPtr, ByVal w As IntPtr, ByRef root As IntPtr, ByRef parent As IntPtr, ByRef children As IntPtr, ByRef n As Integer) As Integer
+    Private Declare Function XFree Lib "libX11.so.6" (ByVal p As IntPtr) As Integer
 End Class

@@ -166,6 +166,8 @@ Public Class Streams2to10Tests
         Dim r As HostMsg = Rig.host.send_raw(3, 17, New Byte() {&H1, &H5, &H41})
         Assert.AreEqual(1, CLng(r.body(0).Value()))
         Assert.AreEqual("99 Msg Format Error", r.body(1)(0)(0).ToString() & " " & r.body(1)(0)(1).Str())
+        r = Rig.host.send(3, 17, L(SecsItem.U4(3), A("FlyAway"), A("CAR-X"), U(1), L()))
+        Assert.AreEqual("1 3", r.body(0).ToString() & " " & r.body(1).Count, "an unknown carrier action is refused with its errors")
         r = Rig.host.send_raw(10, 3, New Byte() {&H1, &H2, &H21, &H1})
         Assert.AreEqual("1", r.body.ToString())
         r = Rig.host.send(3, 27, L(U(1), L(A("x"))))

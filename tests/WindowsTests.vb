@@ -1,4 +1,4 @@
-''' <summary>Jobs 9, 13 and 44-62: the information windows of grbOperation and the debug window's content.</summary>
+''' <summary>Jobs 9, 10, 13 and 44-62: the information windows of grbOperation and the debug window's content.</summary>
 <TestFixture>
 Public Class WindowsTests
     ''' <summary>Clicks the window's button with the engine started; the window shows more than one entry.</summary>
@@ -64,6 +64,28 @@ Public Class WindowsTests
         StringAssert.DoesNotContain("rp count", Rig.log_since(mark))
         Rig.ui(Sub() Rig.main.cbCeDisp.SelectedIndex = 1)
         press(f, f.btnSend, "3006", "vid =9002  ProcessTemperature")
+        close(f, Rig.main.btnCE)
+    End Sub
+
+    <Test>
+    Public Sub J10_BlockModeSendReturnsAfterTheReply()
+        Dim f As formCE = open(Of formCE)(Rig.main.btnCE)
+        Dim n As Integer = Rig.host.received.Count
+        Rig.host.reply_delay_ms = 1500
+        Try
+            For Each m As Integer In {1, 0}
+                send_mode(m)
+                Dim mark As Integer = Rig.log_mark()
+                Dim sw As Stopwatch = Stopwatch.StartNew()
+                press(f, f.btnSend, "999", "S6F11 send ei = 0")
+                Assert.AreEqual(m = 1, sw.ElapsedMilliseconds >= 1500, CStr(Rig.ui(Function() Rig.main.cbBlock.Text)) & " took " & sw.ElapsedMilliseconds & " ms")
+                Assert.IsTrue(Rig.wait_log("S6F12 reply st = 0", mark))
+            Next
+        Finally
+            Rig.host.reply_delay_ms = 0
+        End Try
+        Dim ids = Rig.host.received.Skip(n).Where(Function(x) x.s = 6 AndAlso x.f = 11).Select(Function(x) CLng(x.body(0).Value())).ToList()
+        Assert.AreEqual(2, ids.Distinct().Count(), "each S6F11 carries its own DATAID")
         close(f, Rig.main.btnCE)
     End Sub
 

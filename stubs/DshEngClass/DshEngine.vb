@@ -87,6 +87,8 @@ Namespace DshEngClass
         Private client As TcpClient
         Private stream_out As NetworkStream
         Private ReadOnly send_lock As New Object
+        ''' <summary>The last DATAID an S6F11 of this engine carried.</summary>
+        Friend last_dataid As Integer = 0
         Private selected As Boolean = False
         Private running As Boolean = False
         Private poll_handler As DshCallback.DshMsgPollEventHandler

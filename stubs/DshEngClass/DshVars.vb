@@ -197,8 +197,7 @@ Namespace DshEngClass
                 Next
                 rps.Add(SecsItem.L(SecsItem.U4(rc.rpid), SecsItem.L(vs.ToArray())))
             Next
-            Static dataid As UInteger = 0
-            dataid += 1UI
+            Dim dataid = CUInt(Threading.Interlocked.Increment(eng.last_dataid))
             Dim body = SecsItem.L(SecsItem.U4(dataid), SecsItem.U4(id), SecsItem.L(rps.ToArray()))
             Return eng.send_msg(6, 11, body, True, block, Nothing, callback)
         End Function

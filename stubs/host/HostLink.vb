@@ -29,6 +29,8 @@ Public Class HostLink
     Public selected As Boolean
     ''' <summary>The COMMACK that S1F14 carries (0 accepts communication).</summary>
     Public commack As Integer = 0
+    ''' <summary>How long the host waits before it answers an equipment primary.</summary>
+    Public reply_delay_ms As Integer = 0
 
     ''' <summary>Connects (retrying until timeout_ms) and selects.</summary>
     Public Function connect(ByVal ip As String, ByVal port As Integer, Optional ByVal timeout_ms As Integer = 20000) As Boolean
@@ -169,6 +171,7 @@ Public Class HostLink
                             Else
                                 a = answer(m)
                             End If
+                            Thread.Sleep(reply_delay_ms)
                             send_data(New HostMsg With {.s = m.s, .f = m.f + 1, .sys = m.sys, .body = a})
                         End If
                 End Select

@@ -79,6 +79,11 @@ Namespace DshEngClass
             ms.Position = 0
             Return bf.Deserialize(ms)
         End Function
+        ''' <summary>Parses the body stored under id in table tbl into this object's fields: 0, or -1 when none is stored.</summary>
+        Protected Function parse_stored(ByVal tbl As String, ByVal id As String) As Integer
+            Dim o = find(tbl, id)
+            Return If(o Is Nothing, -1, parse(CType(o, SecsItem)))
+        End Function
         ''' <summary>Loads the stored object id of table tbl into this object's fields: 0, or -1 when none is stored.</summary>
         Protected Function load(ByVal tbl As String, ByVal id As String) As Integer
             Dim o = find(tbl, id)
@@ -197,8 +202,7 @@ Namespace DshEngClass
             Return ids("TRACE")
         End Function
         Public Function [get](ByVal id As String) As Integer
-            Dim o = find("TRACE", id)
-            Return If(o Is Nothing, -1, parse(CType(o, SecsItem)))
+            Return parse_stored("TRACE", id)
         End Function
 
         Protected Friend Overrides Function parse(ByVal b As SecsItem) As Integer
@@ -388,8 +392,7 @@ Namespace DshEngClass
             Return ids("LIMIT")
         End Function
         Public Function [get](ByVal id As String) As Integer
-            Dim o = find("LIMIT", id)
-            Return If(o Is Nothing, -1, parse(CType(o, SecsItem)))
+            Return parse_stored("LIMIT", id)
         End Function
 
         Protected Friend Overrides Function parse(ByVal b As SecsItem) As Integer

@@ -25,8 +25,7 @@ Namespace DshEngClass
             Return ids("PP")
         End Function
         Public Function [get](ByVal id As String) As Integer
-            Dim o = find("PP", id)
-            Return If(o Is Nothing, -1, parse(CType(o, SecsItem)))
+            Return parse_stored("PP", id)
         End Function
         Public Function [set]() As Integer
             put("PP", ppid, src)
@@ -73,8 +72,7 @@ Namespace DshEngClass
             Return ids("FPP")
         End Function
         Public Function [get](ByVal id As String) As Integer
-            Dim o = find("FPP", id)
-            Return If(o Is Nothing, -1, parse(CType(o, SecsItem)))
+            Return parse_stored("FPP", id)
         End Function
         Public Function [set]() As Integer
             put("FPP", fppid, src)

@@ -28,7 +28,7 @@ Friend Class class_Network
             ReDim Me.ip_list(n - 1)
             Dim i As Integer
             For i = 0 To n - 1
-                Dim ip_addr As IPAddress = ip_list(i)
+                Dim ip_addr As IPAddress = host.AddressList(i)
                 ' Only IPv4 addresses are kept.
                 If ip_addr.AddressFamily = System.Net.Sockets.AddressFamily.InterNetwork Then
                     Me.ip_list(ip_count) = host.AddressList(i).ToString

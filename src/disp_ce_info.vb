@@ -41,8 +41,8 @@ Friend Class disp_ce_info
                     rp.Dispose()
                 Next
             End If
-            ce.Dispose()
         End If
+        ce.Dispose()
     End Sub
 
     ''' <summary>

@@ -43,7 +43,7 @@ Public Class dsh_class_timer
 
         For i = 0 To MAX_TIMER - 1
             ctb(i).id = i           ' set timer to each ctb
-            If i < MAX_TIMER - 2 Then
+            If i < MAX_TIMER - 1 Then
                 ctb(i).next = i + 1
             Else
                 ctb(i).next = -1    ' set the last chain = null
@@ -171,11 +171,12 @@ Public Class dsh_class_timer
     End Function
 
     ''' <summary>
-    ''' Blocks until the timer expires or set_event is called. The event is auto-reset, so one Set
-    ''' releases one waiter.
+    ''' Blocks until the timer expires or set_event is called, then stops the timer, which returns
+    ''' its block to the free chain. The event is auto-reset, so one Set releases one waiter.
     ''' </summary>
     Public Sub wait_event(ByVal tn As Integer)
         ctb(tn).evid.WaitOne()
+        dsh_stop_timer(tn)
     End Sub
 
     Public Sub set_event(ByVal tn As Integer)
@@ -191,19 +192,22 @@ Public Class dsh_class_timer
 
         dsh_timer.Enabled = False
         System.Threading.Monitor.Enter(syncObject)
-        i = top_ptr
-        Do While i <> nil
-            ctb(i).t_count -= 1
+        Try
+            i = top_ptr
+            Do While i <> nil
+                ctb(i).t_count -= 1
 
-            ' On expiry the waiter is signalled and the block is returned to the free chain.
-            If ctb(i).t_count = 0 Then
-                ctb(i).evid.Set()
-                do_stop_timer(i)
-            End If
-            i = ctb(i).next
-        Loop
-        System.Threading.Monitor.Exit(syncObject)
-        dsh_timer.Enabled = True
+                ' On expiry the waiter is signalled. A count started below one tick expires at the
+                ' first tick. The block stays in the chain until wait_event stops it.
+                If ctb(i).t_count <= 0 Then
+                    ctb(i).evid.Set()
+                End If
+                i = ctb(i).next
+            Loop
+        Finally
+            System.Threading.Monitor.Exit(syncObject)
+            dsh_timer.Enabled = True
+        End Try
     End Sub
 
 End Class

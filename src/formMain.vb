@@ -226,6 +226,7 @@ Public Class formMain
         ' Only a negative result rolls the buttons back. A positive code is logged as NG but the
         ' panel still switches to the running state.
         If ei < 0 Then
+            Me.eng_class.Dispose()
             Me.btnStart.Enabled = True
             Exit Sub
         End If

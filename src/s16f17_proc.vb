@@ -58,6 +58,7 @@ Class s16f17_proc
                 For i As Integer = 0 To ok_count - 1
                     drc.prjid += ok_str_list(i)
                 Next i
+                Call drc.Dispose()
             Else
                 OutLog(" delete all prj")
                 Dim prj As New DshPrj

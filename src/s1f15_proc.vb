@@ -29,6 +29,7 @@ Class s1f15_proc
         ack = formAckSet.get_ack_data(0)
         Dim drc As New DshS1F16Response
         Call drc.response(trid, ack)
+        Call drc.Dispose()
     End Sub
 
 End Class

@@ -29,6 +29,7 @@ Class s1f17_proc
         ack = formAckSet.get_ack_data(1)
         Dim drc As New DshS1F18Response
         Call drc.response(trid, ack)
+        Call drc.Dispose()
     End Sub
 
 End Class

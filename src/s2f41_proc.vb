@@ -24,10 +24,11 @@ Class s2f41_proc
         ea = decode_s2f41(smsg)
         OutLog(" decode_s2f41() = " & ea.ToString)
 
-        Dim my_res As New DshRCmdRsp(ack)
         If ea < 0 Then
+            ack = 5
             err_count = 1
         End If
+        Dim my_res As New DshRCmdRsp(ack)
         For i As Integer = 0 To err_count - 1
             Dim name As String = "?????"
             Call my_res.add_ack(name, i + 1)
@@ -46,84 +47,89 @@ Class s2f41_proc
         Dim ea = -1
         Dim ptmp As IntPtr
 
-        ReDim bbuf(255)
-        ptmp = Marshal.AllocCoTaskMem(256)
+        ' One byte more than D_GetItem copies, for the terminating 0.
+        ReDim bbuf(256)
+        ptmp = Marshal.AllocCoTaskMem(257)
 
-        Do
-            Call HSMS.D_InitItemGet(smsg)
-            Dim ld As Integer = HSMS.D_GetItem(smsg, 0, bbuf, 0)
-            If ld <> 2 Then
-                OutLog("  !! S2F41 - decodo error 1")
-                Exit Do
-            End If
-            ld = HSMS.D_GetItem(smsg, 16, bbuf, 256)
-            If ld <> 9 Then
-                OutLog("  !! S2F41 - decodo error 2")
-                Exit Do
-            End If
-            bbuf(ld) = 0
-            Marshal.Copy(bbuf, 0, ptmp, ld + 1)
-            info.rcmd = Marshal.PtrToStringAnsi(ptmp)
-
-            ld = HSMS.D_GetItem(smsg, 0, bbuf, 0)
-            If ld <> 7 Then
-                OutLog("  !! S2F41 - decode error 3")
-                Exit Do
-            End If
-            ea = 0
-            ReDim info.plist(5)
-            For i As Integer = 0 To 6 - 1
+        Try
+            Do
+                Call HSMS.D_InitItemGet(smsg)
+                Dim ld As Integer = HSMS.D_GetItem(smsg, 0, bbuf, 0)
+                If ld <> 2 Then
+                    OutLog("  !! S2F41 - decodo error 1")
+                    Exit Do
+                End If
                 ld = HSMS.D_GetItem(smsg, 16, bbuf, 256)
-                If ld < 0 Then
-                    ea = -1
-                    Exit For
+                If ld <> 9 Then
+                    OutLog("  !! S2F41 - decodo error 2")
+                    Exit Do
                 End If
                 bbuf(ld) = 0
                 Marshal.Copy(bbuf, 0, ptmp, ld + 1)
-                info.plist(i) = Marshal.PtrToStringAnsi(ptmp)
-            Next i
-            If ea < 0 Then
-                Exit Do
-            End If
+                info.rcmd = Marshal.PtrToStringAnsi(ptmp)
 
-            ea = -1
-            ld = HSMS.D_GetItem(smsg, 0, bbuf, 0)
-            If ld < 0 Then
-                Exit Do
-            End If
-            info.w_count = ld
-            ReDim info.datax(info.w_count - 1)
-            ea = 0
-            For i As Integer = 0 To CInt(info.w_count) - 1
                 ld = HSMS.D_GetItem(smsg, 0, bbuf, 0)
-                If ld <> 35 Then
-                    'decode err
-                    ea = -1
-                    Exit For
+                If ld <> 7 Then
+                    OutLog("  !! S2F41 - decode error 3")
+                    Exit Do
                 End If
-                ReDim info.datax(i)(34)
-                For j As Integer = 0 To 35 - 1
+                ea = 0
+                ReDim info.plist(5)
+                For i As Integer = 0 To 6 - 1
                     ld = HSMS.D_GetItem(smsg, 16, bbuf, 256)
                     If ld < 0 Then
+                        ea = -1
+                        Exit For
+                    End If
+                    ld = Math.Min(ld, 256)
+                    bbuf(ld) = 0
+                    Marshal.Copy(bbuf, 0, ptmp, ld + 1)
+                    info.plist(i) = Marshal.PtrToStringAnsi(ptmp)
+                Next i
+                If ea < 0 Then
+                    Exit Do
+                End If
+
+                ea = -1
+                ld = HSMS.D_GetItem(smsg, 0, bbuf, 0)
+                If ld < 0 Then
+                    Exit Do
+                End If
+                info.w_count = ld
+                ReDim info.datax(info.w_count - 1)
+                ea = 0
+                For i As Integer = 0 To CInt(info.w_count) - 1
+                    ld = HSMS.D_GetItem(smsg, 0, bbuf, 0)
+                    If ld <> 35 Then
                         'decode err
                         ea = -1
                         Exit For
                     End If
-                    bbuf(ld) = 0
-                    Marshal.Copy(bbuf, 0, ptmp, ld + 1)
-                    info.datax(i)(j) = Marshal.PtrToStringAnsi(ptmp)
-                Next j
+                    ReDim info.datax(i)(34)
+                    For j As Integer = 0 To 35 - 1
+                        ld = HSMS.D_GetItem(smsg, 16, bbuf, 256)
+                        If ld < 0 Then
+                            'decode err
+                            ea = -1
+                            Exit For
+                        End If
+                        ld = Math.Min(ld, 256)
+                        bbuf(ld) = 0
+                        Marshal.Copy(bbuf, 0, ptmp, ld + 1)
+                        info.datax(i)(j) = Marshal.PtrToStringAnsi(ptmp)
+                    Next j
+                    If ea < 0 Then
+                        Exit For
+                    End If
+                Next i
                 If ea < 0 Then
-                    Exit For
+                    Exit Do
                 End If
-            Next i
-            If ea < 0 Then
                 Exit Do
-            End If
-            Exit Do
-        Loop
-
-        Call Marshal.FreeCoTaskMem(ptmp)
+            Loop
+        Finally
+            Call Marshal.FreeCoTaskMem(ptmp)
+        End Try
         If ea = 0 Then
             Call print_content()
         End If

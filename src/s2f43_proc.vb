@@ -30,15 +30,15 @@ Class s2f43_proc
             ea = formAckSet.get_ack_data(4)
             drc = New DshSpoolRsp(ea)
             If ea <> 0 Then
-                Dim unit As New DshSpoolRspUnit
-                unit.strack = 1
                 For i As Integer = 0 To info.count - 1
-                    unit.stream = info.list(i).stream
                     For j As Integer = 0 To info.list(i).count - 1
-                        unit.func += info.list(i).func_list(j)
+                        Dim unit As New DshSpoolRspUnit
+                        unit.strack = 1
+                        unit.stream = info.list(i).stream
+                        unit.func = info.list(i).func_list(j)
+                        Call drc.add(unit)
                     Next j
                 Next i
-                Call drc.add(unit)
             End If
         Else
             ea = 1

@@ -47,6 +47,9 @@ Public Class Streams2to10Tests
         Dim wafer As SecsItem = L(Enumerable.Range(0, 35).Select(Function(i) A("w" & i)).ToArray())
         Assert.AreEqual(0, ask(2, 41, L(A("PP-SELECT"), L(A("p0"), A("p1"), A("p2"), A("p3"), A("p4"), A("p5"), L(wafer))),
                                "rcmd = PP-SELECT", "0-34 = w34", "decode_s2f41() = 0"))
+        ' parameters of 256 bytes and more are decoded and answered
+        Assert.AreEqual(0, ask(2, 41, L(A("PP-SELECT"), L(A(New String("x"c, 256)), A(New String("y"c, 300)), A("p2"), A("p3"), A("p4"), A("p5"), L())),
+                               "i-0.  = " & New String("x"c, 256), "i-1.  = " & New String("y"c, 256), "decode_s2f41() = 0"))
     End Sub
 
     <Test>
@@ -156,7 +159,7 @@ Public Class Streams2to10Tests
         For Each e As Integer() In expect
             Assert.AreEqual(e(2), ask(e(0), e(1), bad), "S" & e(0) & "F" & e(1))
         Next
-        Assert.AreEqual(0, ask(2, 41, bad, "S2F41 - decodo error 1"))
+        Assert.AreEqual(5, ask(2, 41, bad, "S2F41 - decodo error 1"))
         Assert.AreEqual(1, ask(2, 45, L(SecsItem.U4(1), L(L(SecsItem.U4(8193), L(L(U(1), U(2), A("x")))))), " !! S2F45 decode error"))
     End Sub
 

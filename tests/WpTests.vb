@@ -62,6 +62,24 @@ Public Class WpTests
         Rig.click(Rig.main.btnWpStart)
     End Sub
 
+    ''' <summary>
+    ''' The timer of the WP steps: a wait ends when its timer expired before the wait or was shorter
+    ''' than a tick, and an expiry next to a stopped timer leaves the timer working.
+    ''' </summary>
+    <Test, Order(0)>
+    Public Sub WpStepTimer_WaitsEndAndTheTimerKeepsTicking()
+        Dim t As dsh_class_timer = Rig.main.dsh_timer
+        Dim waited As Func(Of Integer, Boolean) = Function(tn) Threading.Tasks.Task.Run(Sub() t.wait_event(tn)).Wait(3000)
+        Dim late As Integer = t.dsh_start_timer(20)
+        Threading.Thread.Sleep(200)
+        Assert.IsTrue(waited(late), "expired before the wait")
+        Assert.IsTrue(waited(t.dsh_start_timer(0)), "shorter than a tick")
+        Dim y As Integer = t.dsh_start_timer(50)
+        t.dsh_stop_timer(t.dsh_start_timer(10))
+        Assert.IsTrue(waited(y), "expiry next to a stopped timer")
+        Assert.IsTrue(waited(t.dsh_start_timer(10)), "ticking after that expiry")
+    End Sub
+
     <Test, Order(1)>
     Public Sub J63_WpStartRunsACarrierThroughLoadProcessUnload()
         start_wp()

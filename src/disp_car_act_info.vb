@@ -6,21 +6,21 @@ Friend Class disp_car_act_info
     ''' <summary>
     ''' Logs a carrier action with one block of lines per attribute.
     ''' </summary>
-    Public Shared Sub disp_DshCardAction(ByRef info As DshEngClass.DshCarAction)
+    Public Shared Sub disp_DshCarAction(ByRef info As DshEngClass.DshCarAction)
         OutLog("----- DshCarAction Class Information -----")
 
         OutLog("    action    = " & Convert.ToString(info.caction))
         OutLog("    carid     = " & Convert.ToString(info.carid))
         OutLog("    attr count= " & info.count.ToString)
         Dim i, j, k As Integer
-        Dim attr_count As Integer
+        Dim attr_index As Integer
         ' info.count bounds the loop, so list must hold at least that many entries.
         For i = 0 To info.count - 1
             OutLog("      " & i.ToString & ". attrid    = " & info.list(i).attrid)
             ' attr_index selects which field holds this attribute's value, and only that field is
             ' printed. Values outside 0 to 10 print just the attrid.
-            attr_count = info.list(i).attr_index
-            Select Case attr_count
+            attr_index = info.list(i).attr_index
+            Select Case attr_index
                 Case 0
                     OutLog("         objtype   = " & info.list(i).objtype)
 

@@ -152,7 +152,7 @@ Class disp_cj_info
 		Dim j As Integer
 		Dim rcnt As Integer
 		dim str as String
-		dim cj As DshEngClass.DshObjPara
+		dim rule As DshEngClass.DshObjPara
 		dim ms As DshEngClass.DshStatusPara
 
 		OutLog("         count   = " + count.ToString)
@@ -162,10 +162,10 @@ Class disp_cj_info
 				rcnt = list(i).control_rule_list.count
 				OutLog("             control rule count = " + rcnt.ToString)
 				For j = 0 To rcnt - 1
-					cj = list(i).control_rule_list.control_list(j)
-					OutLog("              " + j.ToString + ". name  = " + cj.name)
+					rule = list(i).control_rule_list.control_list(j)
+					OutLog("              " + j.ToString + ". name  = " + rule.name)
 					' Control rule values are converted from value, format and size.
-					str = DshEngClass.DshLib.DshPtrToFmtDataString(cj.value, cj.format, cj.size)
+					str = DshEngClass.DshLib.DshPtrToFmtDataString(rule.value, rule.format, rule.size)
 					OutLog("                 value = " + str)
 
 				Next j

@@ -27,7 +27,7 @@ Partial Class formMain
         Me.btnPrj = New System.Windows.Forms.Button()
         Me.btnMonitor = New System.Windows.Forms.Button()
         Me.btnCj = New System.Windows.Forms.Button()
-        Me.grbScienario = New System.Windows.Forms.GroupBox()
+        Me.grbScenario = New System.Windows.Forms.GroupBox()
         Me.btnState = New System.Windows.Forms.Button()
         Me.btnWpStop = New System.Windows.Forms.Button()
         Me.btnLoadStop = New System.Windows.Forms.Button()
@@ -75,7 +75,7 @@ Partial Class formMain
         Me.btnEnable = New System.Windows.Forms.Button()
         Me.btnCancel = New System.Windows.Forms.Button()
         Me.btnHSMSMon = New System.Windows.Forms.Button()
-        Me.grbScienario.SuspendLayout()
+        Me.grbScenario.SuspendLayout()
         Me.grbOperation.SuspendLayout()
         Me.grboxComm.SuspendLayout()
         Me.SuspendLayout()
@@ -146,25 +146,25 @@ Partial Class formMain
         Me.btnCj.Text = "CJ情報"
         Me.btnCj.UseVisualStyleBackColor = False
         '
-        'grbScienario
+        'grbScenario
         '
-        Me.grbScienario.Controls.Add(Me.btnMonitor)
-        Me.grbScienario.Controls.Add(Me.btnState)
-        Me.grbScienario.Controls.Add(Me.btnWpStop)
-        Me.grbScienario.Controls.Add(Me.btnLoadStop)
-        Me.grbScienario.Controls.Add(Me.label5)
-        Me.grbScienario.Controls.Add(Me.label4)
-        Me.grbScienario.Controls.Add(Me.label3)
-        Me.grbScienario.Controls.Add(Me.lampUnload)
-        Me.grbScienario.Controls.Add(Me.lampProc)
-        Me.grbScienario.Controls.Add(Me.lampLoad)
-        Me.grbScienario.Controls.Add(Me.btnWpStart)
-        Me.grbScienario.Location = New System.Drawing.Point(3, 381)
-        Me.grbScienario.Name = "grbScienario"
-        Me.grbScienario.Size = New System.Drawing.Size(318, 99)
-        Me.grbScienario.TabIndex = 98
-        Me.grbScienario.TabStop = False
-        Me.grbScienario.Text = "WP処理シナリオ操作"
+        Me.grbScenario.Controls.Add(Me.btnMonitor)
+        Me.grbScenario.Controls.Add(Me.btnState)
+        Me.grbScenario.Controls.Add(Me.btnWpStop)
+        Me.grbScenario.Controls.Add(Me.btnLoadStop)
+        Me.grbScenario.Controls.Add(Me.label5)
+        Me.grbScenario.Controls.Add(Me.label4)
+        Me.grbScenario.Controls.Add(Me.label3)
+        Me.grbScenario.Controls.Add(Me.lampUnload)
+        Me.grbScenario.Controls.Add(Me.lampProc)
+        Me.grbScenario.Controls.Add(Me.lampLoad)
+        Me.grbScenario.Controls.Add(Me.btnWpStart)
+        Me.grbScenario.Location = New System.Drawing.Point(3, 381)
+        Me.grbScenario.Name = "grbScenario"
+        Me.grbScenario.Size = New System.Drawing.Size(318, 99)
+        Me.grbScenario.TabIndex = 98
+        Me.grbScenario.TabStop = False
+        Me.grbScenario.Text = "WP処理シナリオ操作"
         '
         'btnState
         '
@@ -671,7 +671,7 @@ Partial Class formMain
         Me.Controls.Add(Me.label6)
         Me.Controls.Add(Me.cbBkUp)
         Me.Controls.Add(Me.btnStart)
-        Me.Controls.Add(Me.grbScienario)
+        Me.Controls.Add(Me.grbScenario)
         Me.Controls.Add(Me.btnDebug)
         Me.Controls.Add(Me.btnSN)
         Me.Controls.Add(Me.label7)
@@ -685,8 +685,8 @@ Partial Class formMain
         Me.Icon = CType(resources.GetObject("$this.Icon"), System.Drawing.Icon)
         Me.Name = "formMain"
         Me.Text = "DshEngClass - デモプログラム VB2008"
-        Me.grbScienario.ResumeLayout(False)
-        Me.grbScienario.PerformLayout()
+        Me.grbScenario.ResumeLayout(False)
+        Me.grbScenario.PerformLayout()
         Me.grbOperation.ResumeLayout(False)
         Me.grboxComm.ResumeLayout(False)
         Me.grboxComm.PerformLayout()
@@ -699,7 +699,7 @@ Partial Class formMain
     Friend WithEvents btnPrj As System.Windows.Forms.Button
     Friend WithEvents btnMonitor As System.Windows.Forms.Button
     Friend WithEvents btnCj As System.Windows.Forms.Button
-    Private WithEvents grbScienario As System.Windows.Forms.GroupBox
+    Private WithEvents grbScenario As System.Windows.Forms.GroupBox
     Friend WithEvents btnState As System.Windows.Forms.Button
     Friend WithEvents btnWpStop As System.Windows.Forms.Button
     Friend WithEvents btnLoadStop As System.Windows.Forms.Button

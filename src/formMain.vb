@@ -170,7 +170,7 @@ Public Class formMain
         btnStart.Enabled = Not f
         btnStop.Enabled = f
         grbOperation.Enabled = f
-        grbScienario.Enabled = f
+        grbScenario.Enabled = f
         btnLoadStop.Enabled = Not f
     End Sub
 
@@ -482,7 +482,7 @@ Public Class formMain
     <System.Security.Permissions.PermissionSet(System.Security.Permissions.SecurityAction.Demand, Name:="FullTrust")> _
     Protected Overloads Overrides Sub WndProc(ByRef m As System.Windows.Forms.Message)
         Dim msg As Integer
-        Dim b_f As Boolean
+        Dim enable As Boolean
         Dim ua, ub As Integer
 
         ' Custom messages are numbered from 3003. For example, 3017 - 3003 = 14 selects case 14.
@@ -557,21 +557,21 @@ Public Class formMain
             ' and LParam 0 disables it. Any other LParam enables it.
             Case 14
                 '------ ＡＰ復旧確認
-                b_f = True
+                enable = True
 
                 If CInt(m.LParam) = 0 Then
-                    b_f = False
+                    enable = False
                 End If
 
                 Select Case CInt(m.WParam)
                     Case 0
-                        Me.btnEnable.Enabled = b_f
+                        Me.btnEnable.Enabled = enable
 
                     Case 1
-                        Me.btnCancel.Enabled = b_f
+                        Me.btnCancel.Enabled = enable
 
                     Case 2
-                        Me.btnDisable.Enabled = b_f
+                        Me.btnDisable.Enabled = enable
 
                 End Select
 

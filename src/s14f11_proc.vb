@@ -5,33 +5,33 @@ Module s14f11_proc
 	End Sub
 
 	Public Sub s14f11(ByVal trid As UInteger, ByRef smsg As DshEngClass.DSHMSG)
-		Dim locl As DshEngClass.DshCj
+		Dim req_class As DshEngClass.DshCj
 		Dim rsp As DshEngClass.DshS14Rsp
-		Dim rcode, ei, scnt, ecnt, psate As Integer
+		Dim rcode, ei, scnt, ecnt, proc_state As Integer
 		Dim d_res As DshEngClass.DshS14F12Response
 
 		OutLog("  S14F11 : Delete Object Request(Cj)")
-		locl = New DshEngClass.DshCj
+		req_class = New DshEngClass.DshCj
 		rsp = New DshEngClass.DshS14Rsp
 		d_res = New DshEngClass.DshS14F12Response
 
 		rcode = 0
 		ecnt = 0
 
-		locl = New DshEngClass.DshCj
-		ei = locl.decode(smsg)
+		req_class = New DshEngClass.DshCj
+		ei = req_class.decode(smsg)
 		If ei = 0 Then
 			If ei = 0 Then
 				' オートハンドリングしていなかったら
-				psate = DshWpInfo.get_proc_state()
+				proc_state = DshWpInfo.get_proc_state()
 				' The WP is told only when the process state is 16.
-				If (psate = 16) Then
+				If (proc_state = 16) Then
 					' WPにPJオペレーション中キュー
 					DshWpInfo.send_wp_msg(2, 3595, 0, 0, IntPtr.Zero, IntPtr.Zero)
 				End If
 				' PJ をDELETEする
-				locl.delete(locl.cjid)
-				disp_cj_info.disp_DshCj(locl)
+				req_class.delete(req_class.cjid)
+				disp_cj_info.disp_DshCj(req_class)
 			End If
 			' A non-zero ack from setting 16 adds five error entries, with codes 1, 4, 7, 10 and
 			' 13.
@@ -39,14 +39,14 @@ Module s14f11_proc
 			If (rcode <> 0) Then
 				ecnt = 5
 			End If
-			rsp.init_set(locl, rcode)
+			rsp.init_set(req_class, rcode)
 			For scnt = 0 To ecnt - 1
 				rsp.add_error(scnt * 3 + 1, "errtext-" + scnt.ToString)
 			Next
 		Else
 			OutLog("  !! S14F11 decode error")
 			rcode = 5
-			rsp.init_set(locl, rcode)
+			rsp.init_set(req_class, rcode)
 			' ecnt is still 0 here, so a decode error replies with code 5 and no error entries.
 			For scnt = 0 To ecnt - 1
 				rsp.add_error(scnt * 3 + 1, "errtext-" + scnt.ToString)

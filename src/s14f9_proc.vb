@@ -9,7 +9,7 @@ Module s14f9_proc
 	''' </summary>
 	Public Sub s14f9(ByVal trid As UInteger, ByRef smsg As DshEngClass.DSHMSG)
 		Dim rcode As Integer
-		Dim ei, scnt, ecnt, psate As Integer
+		Dim ei, scnt, ecnt, proc_state As Integer
 		Dim cjname As String
 		Dim s14f10_res As DshEngClass.DshS14F10Response
 
@@ -34,9 +34,9 @@ Module s14f9_proc
 			ei = req_class.[set]()
 			OutLog("  S14F9 req_class.set() = " + ei.ToString)
 			If ei = 0 Then
-				psate = DshWpInfo.get_proc_state()
+				proc_state = DshWpInfo.get_proc_state()
 				' In state 10 the display is skipped, and the WP is told after the reply instead.
-				If (psate = 10) Then
+				If (proc_state = 10) Then
 					' WP PJOBMG 中は、Complete にしない
 				Else
 					disp_cj_info.disp_DshCj(req_class)
@@ -67,8 +67,8 @@ Module s14f9_proc
 		' never handed the empty cjname.
 		If rcode = 0 Then
 			' スレッドの状態を確認し、Active に
-			psate = DshWpInfo.get_proc_state()
-			If (psate = 10) Then
+			proc_state = DshWpInfo.get_proc_state()
+			If (proc_state = 10) Then
 				DshWpInfo.set_cjid(cjname)
 				DshWpInfo.send_wp_msg(2, 3593, 0, 0, IntPtr.Zero, IntPtr.Zero)
 			End If

@@ -8,7 +8,7 @@ Module s15f13_proc
         Dim rcp_info As DshEngClass.DshRecipe
         Dim s15f14 As DshEngClass.DshS15F14Response
         Dim rsp As DshEngClass.DshS15Rsp
-        Dim ei, rcode, scnt, ecnt, psate As Integer
+        Dim ei, rcode, scnt, ecnt, proc_state As Integer
         Dim rcpname As String = ""
 
         OutLog("  S15F13 : Create / Update Recipe Request")
@@ -22,9 +22,9 @@ Module s15f13_proc
             rcpname = rcp_info.rcpid
             rcp_info.[set]()
             ' オートハンドリングしていなかったら
-            psate = DshWpInfo.get_proc_state()
+            proc_state = DshWpInfo.get_proc_state()
             ' In state 101 the display is skipped, and the WP is notified after the reply.
-            If (psate = 101) Then
+            If (proc_state = 101) Then
             Else
                 disp_rcp_info.disp_DshRecipe(rcp_info)
             End If
@@ -54,8 +54,8 @@ Module s15f13_proc
         ' set here, because rcode 0 implies decode succeeded.
         If rcode = 0 Then
             ' スレッドの状態を確認し、Active に
-            psate = DshWpInfo.get_proc_state()
-            If (psate = 101) Then
+            proc_state = DshWpInfo.get_proc_state()
+            If (proc_state = 101) Then
                 DshWpInfo.set_rcpid(rcpname)
                 DshWpInfo.send_wp_msg(2, 3853, 0, 0, IntPtr.Zero, IntPtr.Zero)
             End If

@@ -5,18 +5,18 @@ Module s15f3_proc
     End Sub
 
     Public Sub s15f3(ByVal trid As UInteger, ByRef smsg As DshEngClass.DSHMSG)
-        Dim rsv As DshEngClass.DshRecipeNameAction
+        Dim rcp_name_act As DshEngClass.DshRecipeNameAction
         Dim rcp_name_act_rsp As DshEngClass.DshS15Rsp
         Dim rcp_name_act_rsp_f4 As DshEngClass.DshS15F4Response
         Dim ei, rcode, scnt, ecnt As Integer
 
         OutLog(" S15F3 : Recipe Name Action Request")
-        rsv = New DshEngClass.DshRecipeNameAction
+        rcp_name_act = New DshEngClass.DshRecipeNameAction
         rcode = 0
         ecnt = 0
-        ei = rsv.decode(smsg)
+        ei = rcp_name_act.decode(smsg)
         If ei = 0 Then
-            disp_rcp_info.disp_DshRecipeNameAction(rsv)
+            disp_rcp_info.disp_DshRecipeNameAction(rcp_name_act)
 
             ' A non-zero ack from setting 18 adds two error entries, with codes 5 and 7 (scnt * 2
             ' + 5).
@@ -41,7 +41,7 @@ Module s15f3_proc
         rcp_name_act_rsp_f4 = New DshEngClass.DshS15F4Response
         rcp_name_act_rsp_f4.response(trid, rcp_name_act_rsp)
 
-        rsv.Dispose()
+        rcp_name_act.Dispose()
         rcp_name_act_rsp.Dispose()
         rcp_name_act_rsp_f4.Dispose()
     End Sub

@@ -10,7 +10,7 @@ Module s16f11_proc
 		Dim rsp As DshEngClass.DshS16Rsp
 		Dim prjid As String
 		Dim ack As Integer
-		Dim ei, psate, ecnt, scnt As Integer
+		Dim ei, proc_state, ecnt, scnt As Integer
 
 		OutLog("  S16F11 : PRJob Create")
 
@@ -28,8 +28,8 @@ Module s16f11_proc
 			OutLog("  S16F11 set ei=" + ei.ToString)
 			If ei = 0 Then
 				' オートハンドリングしていなかったら
-				psate = DshWpInfo.get_proc_state()
-				If (psate = 9) Then
+				proc_state = DshWpInfo.get_proc_state()
+				If (proc_state = 9) Then
 				Else
 					disp_prj_info.disp_DshPrj(prj_info)
 				End If
@@ -61,9 +61,9 @@ Module s16f11_proc
 		' sent.
 		If (ack = 1) Then
 			' スレッドの状態を確認し、まだ生成指示していなかったら、Active に
-			psate = DshWpInfo.get_proc_state()
-			OutLog("  S16F11 st=" + psate.ToString)
-			If (psate = 9) Then
+			proc_state = DshWpInfo.get_proc_state()
+			OutLog("  S16F11 st=" + proc_state.ToString)
+			If (proc_state = 9) Then
 				DshWpInfo.set_prjid(prjid)
 				DshWpInfo.send_wp_msg(2, 4107, 0, 0, IntPtr.Zero, IntPtr.Zero)
 			End If

@@ -12,13 +12,13 @@ Class s1f17_proc
 
         'control_state change
         Dim control_mode As Integer = 1
-        Dim ss As DshSV
-        ss = New DshSV(8194UI)
-        ea = ss.set_value(control_mode)
+        Dim sv As DshSV
+        sv = New DshSV(8194UI)
+        ea = sv.set_value(control_mode)
         If ea < 0 Then
             formMain.fm.OutLog("  !! SV_ControlState change fail. ei=" + ea.ToString)
         End If
-        Call ss.Dispose()
+        Call sv.Dispose()
 
         Call DshWpInfo.set_control_mode(control_mode)
 

@@ -95,10 +95,10 @@ Friend Class class_dgv_v
                 ' disposed once its row is written.
                 v = New DshEngClass.DshV(id_list(i))
                 data(0) = (i + 1).ToString
-                data(1) = v.name
-                data(2) = v.id.ToString
-                data(3) = DshEngClass.HSMS.get_ic_name(v.format)
-                data(4) = DshEngClass.DshLib.ptr_to_string(v.value, v.format)
+                data(CLM_NAME) = v.name
+                data(CLM_ID) = v.id.ToString
+                data(CLM_FMT) = DshEngClass.HSMS.get_ic_name(v.format)
+                data(CLM_VAL) = DshEngClass.DshLib.ptr_to_string(v.value, v.format)
                 class_dgv.PutRowData(i, data)
                 v.Dispose()
             Next i
@@ -122,7 +122,7 @@ Friend Class class_dgv_v
 
         ' Any v_index outside 0 to 3 leaves v_count and both lists unchanged.
         Select Case v_index
-            Case 0
+            Case formDgv.K_EC
                 ec = New DshEngClass.DshEC
                 v_count = ec.id_count
                 If v_count > 0 Then
@@ -131,7 +131,7 @@ Friend Class class_dgv_v
                     ec.get_id_list(id_list, name_list, v_count)
                 End If
 
-            Case 1
+            Case formDgv.K_SV
                 sv = New DshEngClass.DshSV
                 v_count = sv.id_count
                 If v_count > 0 Then
@@ -140,7 +140,7 @@ Friend Class class_dgv_v
                     sv.get_id_list(id_list, name_list, v_count)
                 End If
 
-            Case 2
+            Case formDgv.K_DV
                 dv = New DshEngClass.DshDV
                 v_count = dv.id_count
                 If v_count > 0 Then
@@ -149,7 +149,7 @@ Friend Class class_dgv_v
                     dv.get_id_list(id_list, name_list, v_count)
                 End If
 
-            Case 3
+            Case formDgv.K_V
                 v = New DshEngClass.DshV
                 v_count = v.id_count
                 If v_count > 0 Then

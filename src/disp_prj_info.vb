@@ -55,7 +55,7 @@ Class disp_prj_info
 		OutLog("----- DshS16Rsp Class - S16F" + func.ToString + " -----")
 		' Only the function 6 reply carries a project job id, so it is printed only for that
 		' function.
-		If (func = &H6) Then
+		If (func = 6) Then
 			OutLog("    prjobid   = " + Convert.ToString(info.prjid))
 		End If
 		' Zero prints false; any other acka value prints true.

@@ -36,7 +36,7 @@ Public Class dsh_class_timer
         Dim i As Integer
 
         MAX_TIMER = count
-        top_ptr = -1
+        top_ptr = nil
         free_ptr = 0
         ' Every block starts out on the free chain.
         ReDim ctb(MAX_TIMER - 1)
@@ -46,7 +46,7 @@ Public Class dsh_class_timer
             If i < MAX_TIMER - 1 Then
                 ctb(i).next = i + 1
             Else
-                ctb(i).next = -1    ' set the last chain = null
+                ctb(i).next = nil    ' set the last chain = null
             End If
         Next
 
@@ -97,7 +97,7 @@ Public Class dsh_class_timer
         If timer_n <> nil Then
             If top_ptr = nil Then               ' if first entry
                 top_ptr = timer_n               ' set the timer as top of the chain
-                ctb(top_ptr).next = -1
+                ctb(top_ptr).next = nil
                 ctb(timer_n).t_count = tv
             Else
                 ' place the new ctb at the head of the ctb chain
@@ -128,8 +128,8 @@ Public Class dsh_class_timer
     ''' The caller must hold syncObject.
     ''' </summary>
     Private Shared Sub do_stop_timer(ByVal x As Integer)
-        Dim ptr2 As Integer = -1            ' pointer to timer[i]
-        Dim ptr1 As Integer = -1            ' pointer to timer[i] - 1
+        Dim ptr2 As Integer = nil           ' pointer to timer[i]
+        Dim ptr1 As Integer = nil           ' pointer to timer[i] - 1
         Dim ptr0 As Integer = top_ptr       ' head of the chain
 
         ' When x is the head, ptr1 stays nil, so only top_ptr is relinked.
@@ -165,7 +165,7 @@ Public Class dsh_class_timer
         x = free_ptr
         If x <> nil Then
             free_ptr = ctb(x).next
-            ctb(x).next = -1
+            ctb(x).next = nil
         End If
         Return x
     End Function

@@ -282,14 +282,14 @@ Public Class formMain
 
         If end_status = 0 Then
             WinAPI.SendMessage(h_main, 3004, 1, 0)
-            WinAPI.SendMessage(h_main, 3017, 0, 0)
-            WinAPI.SendMessage(h_main, 3017, 1, 0)
-            WinAPI.SendMessage(h_main, 3017, 2, 1)
+            WinAPI.SendMessage(h_main, 3017, BTN_ENABLE, 0)
+            WinAPI.SendMessage(h_main, 3017, BTN_CANCEL, 0)
+            WinAPI.SendMessage(h_main, 3017, BTN_DISABLE, 1)
         Else
             WinAPI.SendMessage(h_main, 3004, 0, 0)
-            WinAPI.SendMessage(h_main, 3017, 0, 1)
-            WinAPI.SendMessage(h_main, 3017, 1, 0)
-            WinAPI.SendMessage(h_main, 3017, 2, 0)
+            WinAPI.SendMessage(h_main, 3017, BTN_ENABLE, 1)
+            WinAPI.SendMessage(h_main, 3017, BTN_CANCEL, 0)
+            WinAPI.SendMessage(h_main, 3017, BTN_DISABLE, 0)
         End If
         Return 0
 
@@ -379,50 +379,50 @@ Public Class formMain
                 Exit While
             End If
             i = i + 1
-            ei = eng_class.set_reserved_svid(2, CUInt(823))
+            ei = eng_class.set_reserved_svid(2, 823)
             If ei < 0 Then
                 Exit While
             End If
             i = i + 1
-            ei = eng_class.set_reserved_svid(3, CUInt(8233))
+            ei = eng_class.set_reserved_svid(3, 8233)
             If ei < 0 Then
                 Exit While
             End If
             i = i + 1
-            ei = eng_class.set_reserved_svid(4, CUInt(8232))
+            ei = eng_class.set_reserved_svid(4, 8232)
             If ei < 0 Then
                 Exit While
             End If
             i = i + 1
-            ei = eng_class.set_reserved_svid(5, CUInt(824))
+            ei = eng_class.set_reserved_svid(5, 824)
             If ei < 0 Then
                 Exit While
             End If
             i = i + 1
-            ei = eng_class.set_reserved_svid(6, CUInt(8234))
+            ei = eng_class.set_reserved_svid(6, 8234)
             If ei < 0 Then
                 Exit While
             End If
             i = i + 1
-            ei = eng_class.set_reserved_svid(7, CUInt(8250))
+            ei = eng_class.set_reserved_svid(7, 8250)
             If ei < 0 Then
                 Exit While
             End If
             i = i + 1
             ' The slot index is passed explicitly, so slot 10 being registered before 8 and 9 does
             ' not change which slot each ID takes.
-            ei = eng_class.set_reserved_svid(10, CUInt(8251))
+            ei = eng_class.set_reserved_svid(10, 8251)
             If ei < 0 Then
                 Exit While
             End If
             i = i + 1
-            ei = eng_class.set_reserved_svid(8, CUInt(8252))
+            ei = eng_class.set_reserved_svid(8, 8252)
             If ei < 0 Then
                 Exit While
             End If
             i = i + 1
             ' This last result is not tested inside the block. The check after the loop covers it.
-            ei = eng_class.set_reserved_svid(9, CUInt(8253))
+            ei = eng_class.set_reserved_svid(9, 8253)
             Exit While
         End While
         Me.OutLog(" * setup_eq_start() end")
@@ -564,13 +564,13 @@ Public Class formMain
                 End If
 
                 Select Case CInt(m.WParam)
-                    Case 0
+                    Case BTN_ENABLE
                         Me.btnEnable.Enabled = enable
 
-                    Case 1
+                    Case BTN_CANCEL
                         Me.btnCancel.Enabled = enable
 
-                    Case 2
+                    Case BTN_DISABLE
                         Me.btnDisable.Enabled = enable
 
                 End Select
@@ -1037,9 +1037,9 @@ Public Class formMain
             Return 0
         End If
         WinAPI.SendMessage(h_main, 3004, 0, 0)
-        WinAPI.SendMessage(h_main, 3017, 0, 1)
-        WinAPI.SendMessage(h_main, 3017, 1, 0)
-        WinAPI.SendMessage(h_main, 3017, 2, 0)
+        WinAPI.SendMessage(h_main, 3017, BTN_ENABLE, 1)
+        WinAPI.SendMessage(h_main, 3017, BTN_CANCEL, 0)
+        WinAPI.SendMessage(h_main, 3017, BTN_DISABLE, 0)
         Return 0
 
     End Function

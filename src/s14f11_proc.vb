@@ -27,7 +27,7 @@ Module s14f11_proc
 				' The WP is told only when the process state is 16.
 				If (proc_state = 16) Then
 					' WPにPJオペレーション中キュー
-					DshWpInfo.send_wp_msg(2, 3595, 0, 0, IntPtr.Zero, IntPtr.Zero)
+					DshWpInfo.send_wp_msg(2, &HE0B, 0, 0, IntPtr.Zero, IntPtr.Zero)
 				End If
 				' PJ をDELETEする
 				req_class.delete(req_class.cjid)

@@ -70,7 +70,7 @@ Module s14f9_proc
 			proc_state = DshWpInfo.get_proc_state()
 			If (proc_state = 10) Then
 				DshWpInfo.set_cjid(cjname)
-				DshWpInfo.send_wp_msg(2, 3593, 0, 0, IntPtr.Zero, IntPtr.Zero)
+				DshWpInfo.send_wp_msg(2, &HE09, 0, 0, IntPtr.Zero, IntPtr.Zero)
 			End If
 		End If
 	End Sub

@@ -57,7 +57,7 @@ Module s15f13_proc
             proc_state = DshWpInfo.get_proc_state()
             If (proc_state = 101) Then
                 DshWpInfo.set_rcpid(rcpname)
-                DshWpInfo.send_wp_msg(2, 3853, 0, 0, IntPtr.Zero, IntPtr.Zero)
+                DshWpInfo.send_wp_msg(2, &HF0D, 0, 0, IntPtr.Zero, IntPtr.Zero)
             End If
         End If
     End Sub

@@ -65,7 +65,7 @@ Module s16f11_proc
 			OutLog("  S16F11 st=" + proc_state.ToString)
 			If (proc_state = 9) Then
 				DshWpInfo.set_prjid(prjid)
-				DshWpInfo.send_wp_msg(2, 4107, 0, 0, IntPtr.Zero, IntPtr.Zero)
+				DshWpInfo.send_wp_msg(2, &H100B, 0, 0, IntPtr.Zero, IntPtr.Zero)
 			End If
 		End If
 	End Sub

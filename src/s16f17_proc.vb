@@ -24,7 +24,7 @@ Class s16f17_proc
         If trc = 0 Then
             Call disp_prj_info.disp_DshPrjIdList(id_list)
             If 0 < id_list.count Then
-                Dim list_upper As Integer = Math.Max(255, CInt(id_list.count) - 1)
+                Dim list_upper As Integer = Math.Max(255, id_list.count - 1)
                 ReDim err_id_list(list_upper)
                 ReDim err_s_list(list_upper)
                 ReDim ok_str_list(list_upper)

@@ -26,7 +26,7 @@ Friend Class s16f5_proc
                 err_count = 2
             End If
             drc = New DshS16Rsp(info.prjid, ack)
-            For i As Integer = 0 To CInt(err_count) - 1
+            For i As Integer = 0 To err_count - 1
                 drc.add_error(i + 1, "err_text-" + i.ToString)
             Next i
         Else

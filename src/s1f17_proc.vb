@@ -23,7 +23,7 @@ Class s1f17_proc
         Call DshWpInfo.set_control_mode(control_mode)
 
         If DshWpInfo.wp_monitor IsNot Nothing Then
-            WinAPI.SendMessage(DshWpInfo.wp_monitor.Handle, &HBC5, control_mode, 0)
+            WinAPI.SendMessage(DshWpInfo.wp_monitor.Handle, 3013, control_mode, 0)
         End If
 
         ack = formAckSet.get_ack_data(1)

@@ -98,7 +98,7 @@ Class s2f41_proc
                 info.w_count = ld
                 ReDim info.datax(info.w_count - 1)
                 ea = 0
-                For i As Integer = 0 To CInt(info.w_count) - 1
+                For i As Integer = 0 To info.w_count - 1
                     ld = HSMS.D_GetItem(smsg, 0, bbuf, 0)
                     If ld <> 35 Then
                         'decode err

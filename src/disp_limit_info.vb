@@ -10,13 +10,11 @@ Class disp_limit_info
 	''' </summary>
 	Shared Sub disp_DshLimitList( ByRef info As DshEngClass.DshLimitList)
 		Dim i As Integer
-		Dim vinfo As DshEngClass.DshLimit
 
 		OutLog("===== DshLimitList Information =====")
 		OutLog("    vid count  = " + info.count.ToString)
 		For i = 0 To info.count - 1
-			vinfo = info.list(i)
-			disp_DshLimit( vinfo )
+			disp_DshLimit(info.list(i))
 		Next i
 		OutLog("")
 	End Sub

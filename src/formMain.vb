@@ -1,5 +1,4 @@
 Imports DshEngClass
-Imports DshFormLib
 
 ''' <summary>
 ''' Control panel for the engine. Start and stop, the enable, cancel and disable buttons, the three
@@ -175,17 +174,14 @@ Public Class formMain
     End Sub
 
     Private Sub formMain_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
-        Dim bdel As Boolean
-
         If sys_err <> 0 Then
             Exit Sub
         End If
 
         '------ ｴﾝｼﾞﾝ停止中？
-        bdel = Me.btnStart.Enabled()
         ' btnStart is disabled from the start click until the engine is stopped, so a disabled
         ' button means closing is refused.
-        If bdel = False Then
+        If Me.btnStart.Enabled = False Then
             e.Cancel = True
             MessageBox.Show("ｴﾝｼﾞﾝを停止してから終了してください。")
             Exit Sub
@@ -483,7 +479,6 @@ Public Class formMain
     Protected Overloads Overrides Sub WndProc(ByRef m As System.Windows.Forms.Message)
         Dim msg As Integer
         Dim enable As Boolean
-        Dim ua, ub As Integer
 
         ' Custom messages are numbered from 3003. For example, 3017 - 3003 = 14 selects case 14.
         ' Other messages give values outside these cases and only pass through.
@@ -615,7 +610,7 @@ Public Class formMain
         Me.alid_list = New DshIdList(0, 0, 0)         '<<<<--- 0はalidファイル読み込み 
         Me.ceid_list = New DshIdList(0, 0, 0)         '<<<<--- 0はceidファイル読み込み
 
-        setup_id_list.setup_ce_list(Me.ceid_list)    'CSV('\dsheng3\lib\data\ceid.csv　)NEEDS_40件
+        setup_id_list.setup_ce_list(Me.ceid_list)    'CSV('\dsheng3\lib\data\ceid.csv　)40件
         setup_id_list.setup_al_list(Me.alid_list)    'CSV('\dsheng3\lib\data\alid.csv　)85件
 
     End Sub

@@ -11,7 +11,6 @@ Module s14f11_proc
 		Dim d_res As DshEngClass.DshS14F12Response
 
 		OutLog("  S14F11 : Delete Object Request(Cj)")
-		req_class = New DshEngClass.DshCj
 		rsp = New DshEngClass.DshS14Rsp
 		d_res = New DshEngClass.DshS14F12Response
 
@@ -21,18 +20,16 @@ Module s14f11_proc
 		req_class = New DshEngClass.DshCj
 		ei = req_class.decode(smsg)
 		If ei = 0 Then
-			If ei = 0 Then
-				' オートハンドリングしていなかったら
-				proc_state = DshWpInfo.get_proc_state()
-				' The WP is told only when the process state is 16.
-				If (proc_state = 16) Then
-					' WPにPJオペレーション中キュー
-					DshWpInfo.send_wp_msg(2, &HE0B, 0, 0, IntPtr.Zero, IntPtr.Zero)
-				End If
-				' PJ をDELETEする
-				req_class.delete(req_class.cjid)
-				disp_cj_info.disp_DshCj(req_class)
+			' オートハンドリングしていなかったら
+			proc_state = DshWpInfo.get_proc_state()
+			' The WP is told only when the process state is 16.
+			If (proc_state = 16) Then
+				' WPにPJオペレーション中キュー
+				DshWpInfo.send_wp_msg(2, &HE0B, 0, 0, IntPtr.Zero, IntPtr.Zero)
 			End If
+			' PJ をDELETEする
+			req_class.delete(req_class.cjid)
+			disp_cj_info.disp_DshCj(req_class)
 			' A non-zero ack from setting 16 adds five error entries, with codes 1, 4, 7, 10 and
 			' 13.
 			rcode = formAckSet.get_ack_data(16)
@@ -54,8 +51,6 @@ Module s14f11_proc
 		End If
 
 		d_res.response(trid, rsp)
-		If (rcode = 0) Then
-		End If
 
 	End Sub
 

@@ -19,7 +19,6 @@ Module s14f9_proc
 		Dim req_class As DshEngClass.DshCj
 		Dim rsp As DshEngClass.DshS14Rsp
 
-		req_class = New DshEngClass.DshCj
 		rsp = New DshEngClass.DshS14Rsp
 		s14f10_res = New DshEngClass.DshS14F10Response
 		rcode = 0

@@ -217,9 +217,4 @@ Class s3f17_proc
         Return 0
     End Function
 
-
-    Private Shared Function InlineAssignHelper(Of T)(ByRef target As T, ByVal value As T) As T
-        target = value
-        Return value
-    End Function
 End Class

@@ -1,8 +1,8 @@
-''' <summary>Jobs 1-8 and 11-13 of the panel, through formMain's own buttons.</summary>
+''' <summary>The panel, through formMain's own buttons.</summary>
 <TestFixture>
 Public Class PanelTests
     <Test, Order(1)>
-    Public Sub J01_StartOpensLogWithBlackLampsAndRestoresBackup()
+    Public Sub StartOpensLogWithBlackLampsAndRestoresBackup()
         Dim f As formMain = Rig.main
         Assert.IsTrue(Rig.ui(Function() f.fLog.Visible))
         For Each b As String In {"lampHSMS", "lampGEMconnection", "lampLoad", "lampProc", "lampUnload"}
@@ -13,7 +13,7 @@ Public Class PanelTests
     End Sub
 
     <Test, Order(2)>
-    Public Sub J03_EngineStartRegistersAndLightsLamps()
+    Public Sub EngineStartRegistersAndLightsLamps()
         Dim mark As Integer = Rig.log_mark()
         Rig.start_engine()
         Dim f As formMain = Rig.main
@@ -27,7 +27,7 @@ Public Class PanelTests
     End Sub
 
     <Test, Order(3)>
-    Public Sub J05_DisableCancelEnableFollowCallbacks()
+    Public Sub DisableCancelEnableFollowCallbacks()
         Rig.start_engine()
         Dim f As formMain = Rig.main
         Rig.click(f.btnDisable)
@@ -48,7 +48,7 @@ Public Class PanelTests
     End Sub
 
     <Test, Order(4)>
-    Public Sub J06_ProductInfoLogsSN()
+    Public Sub ProductInfoLogsSN()
         Rig.start_engine()
         Dim mark As Integer = Rig.log_mark()
         Rig.click(Rig.main.btnSN)
@@ -56,7 +56,7 @@ Public Class PanelTests
     End Sub
 
     <Test, Order(5)>
-    Public Sub J07_LogToFrontRaisesLogOverTheDebugWindow()
+    Public Sub LogToFrontRaisesLogOverTheDebugWindow()
         Dim f As formMain = Rig.main
         Rig.click(f.btnDebug)
         Rig.ui(Sub() f.f_debug.BringToFront())
@@ -67,7 +67,7 @@ Public Class PanelTests
     End Sub
 
     <Test, Order(6)>
-    Public Sub J08_LogMonitorStartsOnce()
+    Public Sub LogMonitorStartsOnce()
         Dim dst As String = IO.Path.Combine(IO.Path.GetDirectoryName(Rig.work_dir), "logmon2")
         IO.Directory.CreateDirectory(dst)
         Dim exe As String = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "logmon2", "logmon2.exe")
@@ -86,7 +86,7 @@ Public Class PanelTests
     End Sub
 
     <Test, Order(7)>
-    Public Sub J11_BackupBringsBackWhatTheEngineHeld()
+    Public Sub BackupBringsBackWhatTheEngineHeld()
         Rig.start_engine()
         Dim f As formMain = Rig.main
         Assert.AreEqual(0, Rig.host.send(1, 15, Nothing).body.Value())
@@ -100,7 +100,7 @@ Public Class PanelTests
     End Sub
 
     <Test, Order(8)>
-    Public Sub J04_EngineStopBlacksLamps()
+    Public Sub EngineStopBlacksLamps()
         Rig.start_engine()
         Dim f As formMain = Rig.main
         Rig.click(Rig.ctl("btnStop"))
@@ -111,7 +111,7 @@ Public Class PanelTests
     End Sub
 
     <Test, Order(9)>
-    Public Sub J12_AckSettingIsUsedAndKept()
+    Public Sub AckSettingIsUsedAndKept()
         Rig.start_engine()
         Dim f As formMain = Rig.main
         Rig.click(f.btnAck)
@@ -130,7 +130,7 @@ Public Class PanelTests
     End Sub
 
     <Test, Order(10)>
-    Public Sub J13_DebugWindowHidesInsteadOfClosing()
+    Public Sub DebugWindowHidesInsteadOfClosing()
         Dim f As formMain = Rig.main
         Rig.click(f.btnDebug)
         Assert.IsTrue(Rig.ui(Function() f.f_debug.Visible AndAlso Not f.btnDebug.Enabled))
@@ -139,11 +139,11 @@ Public Class PanelTests
     End Sub
 End Class
 
-''' <summary>Job 2 and the refusal of job 1: they end the program's form, so they run last.</summary>
+''' <summary>Closing and the refusal of a second instance: they end the program's form, so they run last.</summary>
 <TestFixture>
 Public Class ZzCloseTests
     <Test, Order(1)>
-    Public Sub J02_CloseRefusedWhileEngineRunsThenKeepsBackup()
+    Public Sub CloseRefusedWhileEngineRunsThenKeepsBackup()
         Rig.start_engine()
         Dim f As formMain = Rig.main
         Dim before As Integer = Rig.boxes
@@ -158,7 +158,7 @@ Public Class ZzCloseTests
     End Sub
 
     <Test, Order(2)>
-    Public Sub J01_SecondInstanceIsRefused()
+    Public Sub SecondInstanceIsRefused()
         Dim before As Integer = Rig.boxes
         Dim second As formMain = Rig.ui(Function()
                                              Dim s As New formMain

@@ -1,4 +1,4 @@
-''' <summary>Jobs 32-43: control jobs, recipes and process jobs sent by the host stand-in.</summary>
+''' <summary>Control jobs, recipes and process jobs sent by the host stand-in.</summary>
 <TestFixture>
 Public Class Streams14to16Tests
     Private Shared Function n(ByVal it As SecsItem) As Long
@@ -26,7 +26,7 @@ Public Class Streams14to16Tests
     End Function
 
     <Test>
-    Public Sub J32_S14F9_CreatesControlJob()
+    Public Sub S14F9_CreatesControlJob()
         Dim mark As Integer
         Dim attrs As SecsItem = L(L(A("ObjID"), A("CJ-T1")), L(A("CarrierInputSpec"), L(A("CAR1"))),
             L(A("PauseEvent"), L(SecsItem.U4(3001), SecsItem.U4(3006))), L(A("StartMethod"), SecsItem.Bool(True)),
@@ -41,7 +41,7 @@ Public Class Streams14to16Tests
     End Sub
 
     <Test>
-    Public Sub J33_S14F11_DeletesControlJob()
+    Public Sub S14F11_DeletesControlJob()
         Rig.ask(14, 9, L(A("CJ-T2"), A("ControlJob"), L(L(A("ObjID"), A("CJ-T2")))))
         CollectionAssert.Contains(DshCj.ids(), "CJ-T2")
         Dim mark As Integer
@@ -52,7 +52,7 @@ Public Class Streams14to16Tests
     End Sub
 
     <Test>
-    Public Sub J34_S14F19_GenericService()
+    Public Sub S14F19_GenericService()
         Dim mark As Integer
         Dim r As SecsItem = Rig.ask(14, 19, L(SecsItem.U4(1), A("OP1"), A("EQ"), A("Svc1"), L(L(A("P1"), SecsItem.U4(5)), L(A("P2"), A("x")))), mark)
         Assert.AreEqual(2, r(0).Count)
@@ -61,7 +61,7 @@ Public Class Streams14to16Tests
     End Sub
 
     <Test>
-    Public Sub J35_S15F3_RecipeNamespaceAction()
+    Public Sub S15F3_RecipeNamespaceAction()
         Dim mark As Integer
         Dim r As SecsItem = Rig.ask(15, 3, L(A("NS1"), SecsItem.U1(1)), mark)
         Assert.AreEqual(0, n(r(0)))
@@ -70,7 +70,7 @@ Public Class Streams14to16Tests
     End Sub
 
     <Test>
-    Public Sub J36_S15F5_RenamesRecipe()
+    Public Sub S15F5_RenamesRecipe()
         Rig.ask(15, 13, rcp("RCP-T2", "B2"))
         Dim mark As Integer
         Dim r As SecsItem = Rig.ask(15, 5, L(A("RCP-T2"), A("RCP-T3")), mark)
@@ -82,7 +82,7 @@ Public Class Streams14to16Tests
     End Sub
 
     <Test>
-    Public Sub J37_S15F13_StoresRecipe()
+    Public Sub S15F13_StoresRecipe()
         Dim mark As Integer
         Dim r As SecsItem = Rig.ask(15, 13, rcp("RCP-T1", "BODY-1"), mark)
         Assert.AreEqual(0, n(r(0)))
@@ -91,7 +91,7 @@ Public Class Streams14to16Tests
     End Sub
 
     <Test>
-    Public Sub J38_S15F17_ReturnsStoredBody()
+    Public Sub S15F17_ReturnsStoredBody()
         Rig.ask(15, 13, rcp("RCP-T5", "BODY-5"))
         Dim mark As Integer
         Dim r As SecsItem = Rig.ask(15, 17, L(A("RCP-T5"), SecsItem.Bin(2)), mark)
@@ -101,7 +101,7 @@ Public Class Streams14to16Tests
     End Sub
 
     <Test>
-    Public Sub J39_S16F5_ProcessJobCommand()
+    Public Sub S16F5_ProcessJobCommand()
         Dim mark As Integer
         Dim r As SecsItem = Rig.ask(16, 5, L(SecsItem.U4(1), A("PJ-T1"), A("START"), L(L(A("P1"), SecsItem.U4(7)), L(A("P2"), A("v")))), mark)
         Assert.AreEqual("PJ-T1", r(0).Str())
@@ -110,7 +110,7 @@ Public Class Streams14to16Tests
     End Sub
 
     <Test>
-    Public Sub J40_S16F11_CreatesProcessJob()
+    Public Sub S16F11_CreatesProcessJob()
         Dim mark As Integer
         Dim r As SecsItem = Rig.ask(16, 11, prj_create("PJ-T2"), mark)
         Assert.AreEqual("PJ-T2", r(0).Str())
@@ -121,7 +121,7 @@ Public Class Streams14to16Tests
     End Sub
 
     <Test>
-    Public Sub J41_S16F15_MultiCreate()
+    Public Sub S16F15_MultiCreate()
         Dim mark As Integer
         Dim r As SecsItem = Rig.ask(16, 15, L(SecsItem.U4(1), L(prj("PJ-M1"), prj("PJ-M2"))), mark)
         Assert.AreEqual(2, r(0).Count)
@@ -131,7 +131,7 @@ Public Class Streams14to16Tests
     End Sub
 
     <Test>
-    Public Sub J42_S16F17_DequeuesProcessJobs()
+    Public Sub S16F17_DequeuesProcessJobs()
         Rig.ask(16, 11, prj_create("PJ-D1"))
         Rig.ask(16, 11, prj_create("PJ-D2"))
         Dim mark As Integer
@@ -143,7 +143,7 @@ Public Class Streams14to16Tests
     End Sub
 
     <Test>
-    Public Sub J43_S16F27_ControlJobCommand()
+    Public Sub S16F27_ControlJobCommand()
         Dim mark As Integer
         Dim r As SecsItem = Rig.ask(16, 27, L(A("CJ-T1"), SecsItem.U1(1), L(A("P1"), SecsItem.U4(9))), mark)
         Assert.AreEqual(1, n(r(0)))

@@ -1,4 +1,4 @@
-''' <summary>Jobs 14-31: host messages of streams 1-10 sent by the host stand-in, and their decode-error answers.</summary>
+''' <summary>Host messages of streams 1-10 sent by the host stand-in, and their decode-error answers.</summary>
 <TestFixture>
 Public Class Streams2to10Tests
     Private Shared Function U(ByVal ParamArray v() As Object) As SecsItem
@@ -19,19 +19,19 @@ Public Class Streams2to10Tests
     End Function
 
     <Test>
-    Public Sub J14_S1F15_Offline()
+    Public Sub S1F15_Offline()
         Assert.AreEqual(0, ask(1, 15, Nothing, " S1F15 : Offline Request"))
         Assert.AreEqual("0", DshV.item_of(8194UI).ToString())
     End Sub
 
     <Test>
-    Public Sub J15_S1F17_Online()
+    Public Sub S1F17_Online()
         Assert.AreEqual(0, ask(1, 17, Nothing, " S1F17 : Online Request"))
         Assert.AreEqual("1", DshV.item_of(8194UI).ToString())
     End Sub
 
     <Test>
-    Public Sub J16_S2F23_TraceSendsS6F1()
+    Public Sub S2F23_TraceSendsS6F1()
         Rig.start_engine()
         Dim after As Integer = Rig.host.received.Count
         Assert.AreEqual(0, ask(2, 23, L(SecsItem.U4(7), A("00000020"), SecsItem.U4(2), SecsItem.U4(1), L(SecsItem.U4(8194), SecsItem.U4(8235))),
@@ -43,7 +43,7 @@ Public Class Streams2to10Tests
     End Sub
 
     <Test>
-    Public Sub J17_S2F41_RemoteCommand()
+    Public Sub S2F41_RemoteCommand()
         Dim wafer As SecsItem = L(Enumerable.Range(0, 35).Select(Function(i) A("w" & i)).ToArray())
         Assert.AreEqual(0, ask(2, 41, L(A("PP-SELECT"), L(A("p0"), A("p1"), A("p2"), A("p3"), A("p4"), A("p5"), L(wafer))),
                                "rcmd = PP-SELECT", "0-34 = w34", "decode_s2f41() = 0"))
@@ -53,13 +53,13 @@ Public Class Streams2to10Tests
     End Sub
 
     <Test>
-    Public Sub J18_S2F43_Spool()
+    Public Sub S2F43_Spool()
         Assert.AreEqual(0, ask(2, 43, L(L(U(6), L(U(11), U(13))), L(U(5), L())), "stream = 6", "1. func = 13"))
         CollectionAssert.Contains(DshSpool.get_id_list(), "5")
     End Sub
 
     <Test>
-    Public Sub J19_S2F45_Limits()
+    Public Sub S2F45_Limits()
         Dim lim As SecsItem = L(SecsItem.U4(8193), L(L(U(1), U(10), U(0)), L(U(2), U(20), U(5))))
         Assert.AreEqual(0, ask(2, 45, L(SecsItem.U4(1), L(lim)), "vid            = 8193  ControlStateEvent", "1. limit id = 2", "upperdb  = 20", "vlaack   = 0"))
         Dim d As New DshLimit
@@ -68,14 +68,14 @@ Public Class Streams2to10Tests
     End Sub
 
     <Test>
-    Public Sub J20_S2F49_EnhancedRemoteCommand()
+    Public Sub S2F49_EnhancedRemoteCommand()
         Dim ps As SecsItem = L(P("P1", SecsItem.U4(5)), P("P2", L(SecsItem.U4(1), SecsItem.U4(2))), P("P3", L(P("Q1", A("x")), P("Q2", U(3)))))
         Assert.AreEqual(0, ask(2, 49, L(SecsItem.U4(1), A("OBJ"), A("START"), ps),
                                "command    = START", "cpval  = 5", "multi data count = 2", "multi para count = 2", "1. cpname = Q2"))
     End Sub
 
     <Test>
-    Public Sub J21_S3F17_ProceedWithCarrier()
+    Public Sub S3F17_ProceedWithCarrier()
         Dim attrs As SecsItem = L(P("Capacity", U(2)), P("ContentMap", L(L(A("LOT1"), A("W-1")), L(A("LOT1"), A("W-2")))),
                                   P("SlotMap", L(U(3), U(3))), P("Usage", A("PROD")), P("LocationID", A("LP1")))
         Assert.AreEqual(0, ask(3, 17, L(SecsItem.U4(1), A("ProceedWithCarrier"), A("CAR-T1"), U(1), attrs), "CA_ProcessWithCarrier()", "check_state-1"))
@@ -91,42 +91,42 @@ Public Class Streams2to10Tests
     End Sub
 
     <Test>
-    Public Sub J22_S3F17_PodAction()
+    Public Sub S3F17_PodAction()
         Assert.AreEqual(0, ask(3, 17, L(SecsItem.U4(2), A("PodIn"), A("POD-1"), U(2), L(P("ObjType", A("Pod")), P("Capacity", U(6)))),
                                "S3F17 : Pod Action Control", "podid=POD-1", "Capacity = 6", "caack    = 0"))
     End Sub
 
     <Test>
-    Public Sub J23_S3F23_PortGroupAction()
+    Public Sub S3F23_PortGroupAction()
         Assert.AreEqual(0, ask(3, 23, L(A("ChangeServiceStatus"), A("GRP1"), L(P("ServiceStatus", U(1)), P("Note", A("x")))),
                                "group name = GRP1", "1. para name = Note", "para val  = 1"))
     End Sub
 
     <Test>
-    Public Sub J24_S3F25_PortAction()
+    Public Sub S3F25_PortAction()
         Assert.AreEqual(0, ask(3, 25, L(A("ChangeServiceStatus"), U(2), L(P("ServiceStatus", U(1)), P("Note", A("y")))),
                                "port       = 2", "para val  = y"))
     End Sub
 
     <Test>
-    Public Sub J25_S3F27_ChangeAccess()
+    Public Sub S3F27_ChangeAccess()
         Assert.AreEqual(0, ask(3, 27, L(U(1), L(U(1), U(2))), "mode       = 1", "1. port = 2", "err count= 0"))
     End Sub
 
     <Test>
-    Public Sub J26_S3F35_ReticleTransferJob()
+    Public Sub S3F35_ReticleTransferJob()
         Dim b As SecsItem = L(A("Transfer"), A("POD-2"), U(1), U(2), L(P("A1", U(1))),
                               L(L(A("R1"), U(0), L()), L(A("R2"), U(1), L(P("X", A("y"))))), L(L(A("R3"), U(1))))
         Assert.AreEqual(0, ask(3, 35, b, "podid      = POD-2", "remove     = R1,R2", "place      = R3"))
     End Sub
 
     <Test>
-    Public Sub J27_S7F1_LoadInquire()
+    Public Sub S7F1_LoadInquire()
         Assert.AreEqual(0, ask(7, 1, L(A("PP-I"), SecsItem.U4(100)), "ppid = PP-I", "length = 100"))
     End Sub
 
     <Test>
-    Public Sub J28_S7F3_ProcessProgramSend()
+    Public Sub S7F3_ProcessProgramSend()
         Assert.AreEqual(0, ask(7, 3, L(A("PP-T1"), A("STEP1;STEP2")), "ppbody = STEP1;STEP2"))
         Dim pp As New DshPP
         Assert.AreEqual(0, pp.get("PP-T1"))
@@ -134,19 +134,19 @@ Public Class Streams2to10Tests
     End Sub
 
     <Test>
-    Public Sub J29_S7F23_FormattedProcessProgram()
+    Public Sub S7F23_FormattedProcessProgram()
         Dim cc As SecsItem = L(L(SecsItem.N(SecsItem.F_U2, 1), L(SecsItem.U4(5), A("x"))), L(SecsItem.N(SecsItem.F_U2, 2), L()))
         Assert.AreEqual(0, ask(7, 23, L(A("FPP-T1"), A("EQDEMO"), A("3.0"), cc), "ccode_count= 2", "1. ppara = x", "1. ccode  = 2"))
         CollectionAssert.Contains(DshFPP.get_id_list(), "FPP-T1")
     End Sub
 
     <Test>
-    Public Sub J30_S10F3_TerminalMessage()
+    Public Sub S10F3_TerminalMessage()
         Assert.AreEqual(0, ask(10, 3, L(SecsItem.Bin(1), A("hello")), "tid   = 1", "text  = hello"))
     End Sub
 
     <Test>
-    Public Sub J31_S10F5_TerminalMultiMessage()
+    Public Sub S10F5_TerminalMultiMessage()
         Assert.AreEqual(0, ask(10, 5, L(SecsItem.Bin(2), L(A("line1"), A("line2"))), "count = 2", "1. line2"))
     End Sub
 

@@ -1,4 +1,4 @@
-''' <summary>Jobs 9, 10, 13 and 44-62: the information windows of grbOperation and the debug window's content.</summary>
+''' <summary>The information windows of grbOperation and the debug window's content.</summary>
 <TestFixture>
 Public Class WindowsTests
     ''' <summary>Clicks the window's button with the engine started; the window shows more than one entry.</summary>
@@ -55,7 +55,7 @@ Public Class WindowsTests
     End Sub
 
     <Test>
-    Public Sub J09_CeDisplayModeChoosesReportsOrNot()
+    Public Sub CeDisplayModeChoosesReportsOrNot()
         Dim f As formCE = open(Of formCE)(Rig.main.btnCE)
         Rig.ui(Sub() Rig.main.cbCeDisp.SelectedIndex = 0)
         Dim mark As Integer = Rig.log_mark()
@@ -68,7 +68,7 @@ Public Class WindowsTests
     End Sub
 
     <Test>
-    Public Sub J10_BlockModeSendReturnsAfterTheReply()
+    Public Sub BlockModeSendReturnsAfterTheReply()
         Dim f As formCE = open(Of formCE)(Rig.main.btnCE)
         Dim n As Integer = Rig.host.received.Count
         Rig.host.reply_delay_ms = 1500
@@ -90,7 +90,7 @@ Public Class WindowsTests
     End Sub
 
     <Test>
-    Public Sub J13_DebugLogsEveryObjectOfTheChosenClass()
+    Public Sub DebugLogsEveryObjectOfTheChosenClass()
         Dim f As formMain = Rig.main
         Rig.start_engine()
         Rig.click(f.btnDebug)
@@ -105,7 +105,7 @@ Public Class WindowsTests
     End Sub
 
     <Test>
-    Public Sub J44_EcGridRereadsValues()
+    Public Sub EcGridRereadsValues()
         Dim f As formEC = open(Of formEC)(Rig.main.btnEc)
         Assert.AreEqual("EC - 装置定数一覧表", Rig.ui(Function() f.Text))
         Dim ec As New DshEC(7)
@@ -117,22 +117,22 @@ Public Class WindowsTests
     End Sub
 
     <Test>
-    Public Sub J45_Sv()
+    Public Sub SvWindow()
         log_window(Of formSV)(Rig.main.btnSv, "8194", "vid =8194  ControlState")
     End Sub
 
     <Test>
-    Public Sub J46_Dv()
+    Public Sub DvWindow()
         log_window(Of formDV)(Rig.main.btnDv, "9002", "v value= 25.5")
     End Sub
 
     <Test>
-    Public Sub J47_V()
+    Public Sub VWindow()
         log_window(Of formV)(Rig.main.btnV, "512", "v value= EQDEMO")
     End Sub
 
     <Test>
-    Public Sub J50_CeSendsS6F11NonBlock()
+    Public Sub CeSendsS6F11NonBlock()
         send_mode(0)
         Dim f As formCE = open(Of formCE)(Rig.main.btnCE)
         Dim n As Integer = Rig.host.received.Count
@@ -145,12 +145,12 @@ Public Class WindowsTests
     End Sub
 
     <Test>
-    Public Sub J51_Rp()
+    Public Sub RpWindow()
         log_window(Of formRP)(Rig.main.btnRp, "101", "vid =8211  CarrierUsage")
     End Sub
 
     <Test>
-    Public Sub J52_AlSetsAndClearsBlock()
+    Public Sub AlSetsAndClearsBlock()
         send_mode(1)
         Dim f As formAL = open(Of formAL)(Rig.main.btnAl)
         Dim n As Integer = Rig.host.received.Count
@@ -166,7 +166,7 @@ Public Class WindowsTests
     End Sub
 
     <Test>
-    Public Sub J56_TerminalMessageSendsS10F1()
+    Public Sub TerminalMessageSendsS10F1()
         Dim f As formS10F1 = open(Of formS10F1)(Rig.main.btnTermMsg)
         Dim n As Integer = Rig.host.received.Count
         Rig.ui(Sub() f.txtText.Text = "hello host")
@@ -177,7 +177,7 @@ Public Class WindowsTests
     End Sub
 
     <Test>
-    Public Sub J57_SendReqSendsTheChosenPrimary()
+    Public Sub SendReqSendsTheChosenPrimary()
         Dim f As formSendReq = open(Of formSendReq)(Rig.main.btnMsgSend)
         For Each k As String In {"S1F1", "S1F13", "S2F17"}
             Dim n As Integer = Rig.host.received.Count
@@ -188,58 +188,58 @@ Public Class WindowsTests
     End Sub
 
     <Test>
-    Public Sub J48_Trace()
+    Public Sub TraceWindow()
         store_window(Of formTRACE)(Rig.main.btnTrace, "92", "1. svid = 8235  OnlineRemoteMode", 2, 23, _
             "<L <U4 91> <A 000100> <U4 1> <U4 1> <L <U4 8192>>>", "<L <U4 92> <A 000100> <U4 1> <U4 1> <L <U4 8194> <U4 8235>>>")
     End Sub
 
     <Test>
-    Public Sub J49_Limit()
+    Public Sub LimitWindow()
         store_window(Of formLIMIT)(Rig.main.btnLimit, "9003", "vid            = 9003  WaferCount", 2, 45, _
             "<L <U4 1> <L <L <U4 9001> <L <L <B 1> <U4 100> <U4 10>>>> <L <U4 9003> <L <L <B 1> <U2 50> <U2 5>>>>>>")
     End Sub
 
     <Test>
-    Public Sub J53_Pp()
+    Public Sub PpWindow()
         store_window(Of formPP)(Rig.main.btnPp, "PP-W2", "ppbody = BODY-W2", 7, 3, "<L <A PP-W1> <A BODY-W1>>", "<L <A PP-W2> <A BODY-W2>>")
     End Sub
 
     <Test>
-    Public Sub J54_Fpp()
+    Public Sub FppWindow()
         store_window(Of formFPP)(Rig.main.btnFpp, "FPP-W2", "1. ppara = y", 7, 23, "<L <A FPP-W1> <A EQ> <A 1.0> <L>>", _
             "<L <A FPP-W2> <A EQ> <A 1.0> <L <L <U2 7> <L <U4 5> <A y>>>>>")
     End Sub
 
     <Test>
-    Public Sub J55_Rcp()
+    Public Sub RcpWindow()
         store_window(Of formRCP)(Rig.main.btnRcp, "RCP-W2", "rcpbody    = RB-W2", 15, 13, _
             "<L <U4 1> <BOOLEAN 0> <A RCP-W1> <L> <A RB-W1>>", "<L <U4 2> <BOOLEAN 0> <A RCP-W2> <L> <A RB-W2>>")
     End Sub
 
     <Test>
-    Public Sub J58_Car()
+    Public Sub CarWindow()
         store_window(Of formCAR)(Rig.main.btnCar, "CAR-W2", "substid     = W-W4", 3, 17, car("CAR-W1", "W-W1", "W-W2"), car("CAR-W2", "W-W3", "W-W4"))
     End Sub
 
     <Test>
-    Public Sub J59_Subst()
+    Public Sub SubstWindow()
         store_window(Of formSUBST)(Rig.main.btnSubst, "W-W6", "id         = W-W6", 3, 17, car("CAR-W3", "W-W5", "W-W6"))
     End Sub
 
     <Test>
-    Public Sub J60_Cj()
+    Public Sub CjWindow()
         store_window(Of formCJ)(Rig.main.btnCj, "CJ-W2", "objid      = CJ-W2", 14, 9, "<L <A CJ-W1> <A ControlJob> <L <L <A ObjID> <A CJ-W1>>>>", _
             "<L <A CJ-W2> <A ControlJob> <L <L <A ObjID> <A CJ-W2>>>>")
     End Sub
 
     <Test>
-    Public Sub J61_Prj()
+    Public Sub PrjWindow()
         Dim p As String = "<B 13> <L <L <A CAR1> <L <U1 1>>>> <L <U1 1> <A RCP1> <L>> <BOOLEAN 1> <L>>"
         store_window(Of formPRJ)(Rig.main.btnPrj, "PJ-W2", "prjid          = PJ-W2", 16, 11, "<L <U4 1> <A PJ-W1> " & p, "<L <U4 1> <A PJ-W2> " & p)
     End Sub
 
     <Test>
-    Public Sub J62_Spool()
+    Public Sub SpoolWindow()
         store_window(Of formSPOOL)(Rig.main.btnSpool, "6", "1. func = 13", 2, 43, "<L <L <U1 6> <L <U1 11> <U1 13>>> <L <U1 5> <L>>>")
     End Sub
 End Class

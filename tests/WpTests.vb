@@ -1,7 +1,7 @@
 Imports NUnit.Framework
 Imports DshEngClass
 
-''' <summary>Jobs 63-67: the WP scenario, Rig.host playing the host's part of each carrier.</summary>
+''' <summary>The WP scenario, Rig.host playing the host's part of each carrier.</summary>
 <TestFixture>
 Public Class WpTests
     Private Shared n As Integer         ' host messages already looked at
@@ -81,7 +81,7 @@ Public Class WpTests
     End Sub
 
     <Test, Order(1)>
-    Public Sub J63_WpStartRunsACarrierThroughLoadProcessUnload()
+    Public Sub WpStartRunsACarrierThroughLoadProcessUnload()
         start_wp()
         Assert.IsTrue(Rig.ui(Function() formMain.f_monitor IsNot Nothing AndAlso formMain.f_monitor.Visible), "monitor open")
         For Each id In {8235, &H201D, &H201E}
@@ -98,7 +98,7 @@ Public Class WpTests
     End Sub
 
     <Test, Order(2)>
-    Public Sub J66_StateLogsTheThreeWorkerStates()
+    Public Sub StateLogsTheThreeWorkerStates()
         Dim mark As Integer = Rig.log_mark()
         Rig.click(Rig.main.btnState)
         Dim s As String = Rig.log_since(mark)
@@ -108,7 +108,7 @@ Public Class WpTests
     End Sub
 
     <Test, Order(3)>
-    Public Sub J67_MonitorShowsModesStatesAndFollowsS1F15S1F17()
+    Public Sub MonitorShowsModesStatesAndFollowsS1F15S1F17()
         Dim m As formMonitor = formMain.f_monitor
         Dim txt As Func(Of String) = Function() Rig.ui(Function() m.lblControl.Text + "|" + m.lblAccess.Text + "|" + m.lblLoad.Text)
         Assert.IsTrue(Rig.host.wait_until(Function() txt() = "Control mode : ONLINE (1)|Access mode  : AUTO (1)|load    state : 4", 3000), txt())
@@ -124,7 +124,7 @@ Public Class WpTests
     End Sub
 
     <Test, Order(4)>
-    Public Sub J64_WpStopStopsTheWorkers()
+    Public Sub WpStopStopsTheWorkers()
         Dim f As formMain = Rig.main
         Rig.click(f.btnWpStop)
         Assert.IsTrue(Rig.host.wait_until(Function() DshWpInfo.get_load_state() = -1 AndAlso DshWpInfo.get_proc_state() = -1 AndAlso DshWpInfo.get_unload_state() = -1, 3000))
@@ -133,7 +133,7 @@ Public Class WpTests
     End Sub
 
     <Test, Order(5)>
-    Public Sub J65_EndReservationEndsAfterTheLastCarrier()
+    Public Sub EndReservationEndsAfterTheLastCarrier()
         Dim f As formMain = Rig.main
         start_wp()
         carrier("CAR2")

@@ -1,4 +1,4 @@
-# The host's part of the WP scenario (jobs 63-65) for two carriers: mono out/host/host.exe stubs/host/wp.sml
+# The host's part of the WP scenario for two carriers: mono out/host/host.exe stubs/host/wp.sml
 # Start the engine and click WP開始; click 終了予約 while the second carrier runs to end after it.
 wait S6F11 ceid=3001
 # CarrierArrived: ProceedWithCarrier (carrier id verified)

@@ -13,13 +13,11 @@ Friend Class class_Network
     Public ip_list As String()
 
     Public Sub New()
-        Dim ip_list() As IPAddress
         Dim host As System.Net.IPHostEntry
         Dim n As Integer = 0
 
         host_name = Dns.GetHostName()
         host = Dns.GetHostEntry(host_name)
-        ip_list = Dns.GetHostAddresses(host_name)
 
         n = host.AddressList.Length
         If n > 0 Then

@@ -364,13 +364,12 @@ Public Class formMain
             End If
 
             i = i + 1
-            ' &H2000 is 8192 and &H2001 is 8193.
-            ei = eng_class.set_reserved_svid(0, &H2000)
+            ei = eng_class.set_reserved_svid(0, 8192)
             If ei < 0 Then
                 Exit While
             End If
             i = i + 1
-            ei = eng_class.set_reserved_svid(1, &H2001)
+            ei = eng_class.set_reserved_svid(1, 8193)
             If ei < 0 Then
                 Exit While
             End If
@@ -908,9 +907,9 @@ Public Class formMain
         DshWpInfo.set_access_mode(access_mode)                  'モニター変数の設定
         ' The same DshSV object is retargeted with set_id, so both LPACCESS variables receive the
         ' same access mode. It is disposed once, after the last use.
-        sv.set_id(&H201D)
+        sv.set_id(8221)
         sv.set_value(access_mode)                               'Load LPACCESS
-        sv.set_id(&H201E)
+        sv.set_id(8222)
         sv.set_value(access_mode)                               'Unload LPACCESS
         WinAPI.SendMessage(f_monitor.Handle, 3014, access_mode, 0)
         sv.Dispose()
